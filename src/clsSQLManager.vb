@@ -1,0 +1,50 @@
+Option Compare Text
+
+Imports System.Data.SqlClient
+Imports Mellaria.SAF.SAFCompNET
+
+Public Class clsSQLManager
+Private mConnection As SqlConnection
+
+Friend WriteOnly Property Connection() As SqlConnection
+Set(ByVal Value As SqlConnection)
+mConnection = Value
+End Set
+End Property
+
+Public Function Logon(ByVal DataBase As String, ByVal UserID As String, ByVal PWD As String, Optional ByVal ShowDialog As Boolean = False) As Boolean
+Dim Sel As New SAFLogon
+Dim bRet As Boolean
+If ShowDialog = True Then
+If Sel.DataSource.Items.Contains(DataBase) = False Then Sel.DataSource.Items.Add(DataBase)
+Sel.DataSource.Text = DataBase
+Sel.User.Text = UserID
+Sel.Password.Text = PWD
+Sel.ShowDialog()
+mConnection = Sel.tCN
+' The dialog returns no result of its own, so success means only that it left a
+' connection.
+bRet = (mConnection Is Nothing = False)
+Else
+bRet = Sel.Logon(DataBase, UserID, PWD, True)
+mConnection = Sel.tCN
+End If
+DirectCast(Sel, SAFFormBase).Close()
+Return bRet
+End Function
+
+Public Function Show(Optional ByVal fromMain As Boolean = False) As Boolean
+Dim frmSQLM As New frmSQLManager
+' This is Nothing until Logon has run.
+frmSQLM.Connection = mConnection
+If fromMain = False Then
+frmSQLM.Show()
+Else
+' Application.Run blocks until the form closes, so in this mode Show returns only
+' after the window is closed.
+System.Windows.Forms.Application.Run(frmSQLM)
+End If
+Return True
+End Function
+
+End Class

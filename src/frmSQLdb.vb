@@ -1,0 +1,436 @@
+Option Compare Text
+
+Imports System.Data.SqlClient
+Imports Mellaria.SAF.SAFTypeLibNET
+Imports Mellaria.SAF.VB6Helper.VB6Helper
+Imports Mellaria.SAF.SAFCompNET
+
+''' <summary>
+''' Dialog for picking a database. Callers may preset SQLServer, SQLUser and SQLPass before showing
+''' it, then read Result and SQLDB afterwards.
+''' </summary>
+Friend Class frmSQLdb
+    Inherits SAFIForm
+
+    Private mLogged As Boolean
+    Private bResult As Boolean
+
+    ''' <summary>
+    ''' While True, the TextChanged handlers ignore changes, so text set from code does not
+    ''' overwrite the public fields.
+    ''' </summary>
+    Private mNoChange As Boolean
+
+    Public SQLServer As String = ""
+    Public SQLDB As String = ""
+    Public SQLUser As String = ""
+    Public SQLPass As String = ""
+    ''' <summary>
+    ''' Set only after InitializeComponent, because the designer assigns Text to the fields and
+    ''' would otherwise fire TextChanged into the public fields.
+    ''' </summary>
+    Private isInitialized As Boolean
+
+    Private Sub cmbServer_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbServer.TextChanged
+        If isInitialized = False Then Exit Sub
+        If mNoChange = True Then Exit Sub
+        SQLServer = Trim(cmbServer.Text)
+        'Log Button enabling
+        EnableBtns()
+    End Sub
+
+    Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
+        bResult = False
+        Me.Close()
+    End Sub
+
+    Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
+        ' Relies on a selected item; cmdShow selects index 0 whenever the list is filled.
+        If DBList.Items.Count > 0 Then
+            SQLDB = DBList.SelectedItem.ToString()
+            'Update of servers combo
+            CheckServerList(SQLServer)
+            bResult = True
+        End If
+        Me.Close()
+    End Sub
+
+    Private Sub cmdShow_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdShow.Click
+        Dim Server As String = ""
+        Dim ConnString As String = ""
+        Dim ActiveUserName As String = ""
+        Dim TempStr As String = ""
+
+        Dim SrvList As List(Of String)
+        Dim scmString As SqlCommand
+        Dim drmString As SqlDataReader
+
+        Dim i As Integer = 1
+
+        'String Assignments
+        SQLServer = Trim(cmbServer.Text)
+        i = 2
+        SQLUser = Trim(txUser.Text)
+        i = 3
+        SQLPass = Trim(txPassword.Text)
+        i = 4
+        ' Strips trailing backslashes, e.g. "host\inst\\" becomes "host\inst".
+        While SQLServer.EndsWith("\")
+            i = 5
+            SQLServer = SQLServer.Substring(0, SQLServer.Length - 1)
+            i = 6
+        End While
+
+        'connection
+        Dim cnstring As New SqlConnectionStringBuilder()
+        i = 7
+        With cnstring
+            i = 8
+            .DataSource = SQLServer
+            i = 9
+            .ApplicationName = "SAF 7.0"
+            i = 10
+            .InitialCatalog = "tempdb"
+            i = 11
+            ' With TrustServerCertificate off, the server certificate must validate or Open fails
+            ' and the error box is shown.
+            .Encrypt = True
+            i = 12
+            .TrustServerCertificate = False
+            i = 13
+            If SQLUser = "" Or InStr(1, SQLUser, "\", CompareMethod.Binary) > 0 Then
+                i = 14
+                .IntegratedSecurity = True
+                i = 15
+            Else
+                i = 16
+                .UserID = SQLUser
+                i = 17
+                .Password = SQLPass
+                i = 18
+            End If
+            i = 19
+            .Pooling = True
+            i = 20
+            ConnString = .ConnectionString
+            i = 21
+        End With
+        i = 22
+        mLogged = False
+        i = 23
+        DBList.Items.Clear()
+        i = 24
+        ' Every path must reach EndUpdate: the failure branch calls it before jumping, and the
+        ' success path calls it after the loop.
+        DBList.BeginUpdate()
+        i = 25
+        Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
+
+
+        i = 26
+        Using cnSQLConnect As New SqlConnection()
+            i = 27
+            With cnSQLConnect
+                i = 28
+                Try
+                    i = 29
+                    .ConnectionString = ConnString
+                    i = 30
+                    .Open()
+                    i = 31
+                Catch SQLEx As Exception
+                    i = 32
+                    TempStr = SQLEx.Message
+                    i = 33
+                    SSMGlobal.SAFMsgBox(UIStrings.SStr(UIStrings.safStrings.str_ErrSQLConnectionFailure) & vbCrLf & TempStr, SAFMsgBoxStyle.vbOKOnly + SAFMsgBoxStyle.vbExclamation, "", "", 0)
+                    i = 34
+                    DBList.EndUpdate()
+                    ' The label is inside the Using block, so the connection is still disposed at
+                    ' End Using.
+                    GoTo ShowDBDone
+                End Try
+                i = 36
+                ' Set only after Open succeeds; EnableBtns enables OK only when this is True.
+                mLogged = True
+
+                scmString = New SqlCommand("", cnSQLConnect)
+                SrvList = New List(Of String)
+
+                i = 37
+                If SQLUser = "" Then
+                    i = 38
+                    scmString.CommandText = "SELECT SUser_SName() AS Name"
+                    i = 39
+                    ActiveUserName = scmString.ExecuteScalar().ToString()
+                    i = 40
+                Else
+                    i = 41
+                    ActiveUserName = SQLUser
+                    i = 42
+                End If
+                i = 43
+                scmString.CommandText = "select name as database_name from master.dbo.sysdatabases order by name"
+                drmString = scmString.ExecuteReader()
+                i = 44
+                If drmString.HasRows = True Then
+                    i = 45
+                    While drmString.Read()
+                        i = 46
+                        ' Names are buffered and the reader closed before the list box is filled.
+                        SrvList.Add(drmString("database_name").ToString())
+                        i = 47
+                    End While
+                    i = 48
+                    drmString.Close()
+                    i = 49
+                    For Each Server In SrvList
+                        i = 50
+                        Try
+                            i = 51
+                            DBList.Items.Add(Server)
+                            i = 52
+                        Catch DBEx As Exception
+                            i = 53
+                        End Try
+                        i = 54
+                    Next
+                    i = 55
+                End If
+                i = 56
+            End With
+            i = 57
+            Me.Cursor = System.Windows.Forms.Cursors.Default
+            i = 58
+            DBList.EndUpdate()
+
+            i = 59
+            ' Selecting the first entry keeps SelectedItem non-null for cmdOK_Click.
+            If DBList.Items.Count > 0 Then
+                i = 60
+                DBList.SelectedIndex = 0
+                i = 61
+                DBList.Select()
+                i = 62
+            End If
+
+ShowDBDone:
+            i = 63
+            EnableBtns()
+            i = 64
+            Me.Cursor = System.Windows.Forms.Cursors.Default
+            i = 65
+        End Using
+
+    End Sub
+
+
+    Private Sub frmSQLdb_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        On Error Resume Next
+        ' Stored in twips. Errors are skipped so that a failed settings write cannot block
+        ' closing.
+        SSMGlobal.Settings.SettingsValue("SelectSQLDBTop") = VB6PixelsToTwipsY(Me.Top).ToString()
+        SSMGlobal.Settings.SettingsValue("SelectSQLDBLeft") = VB6PixelsToTwipsX(Me.Left).ToString()
+        SSMGlobal.Settings.SettingsValue("SelectSQLDBWidth") = VB6PixelsToTwipsX(Me.Width).ToString()
+        SSMGlobal.Settings.SettingsValue("SelectSQLDBHeight") = VB6PixelsToTwipsY(Me.Height).ToString()
+    End Sub
+
+    Private Sub frmSQLdb_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
+        Dim KeyCode As Integer = eventArgs.KeyCode
+        ' KeyPreview lets the form see Ctrl+F4 before the focused control does; it is treated as
+        ' Cancel.
+        If eventArgs.Control AndAlso (KeyCode = System.Windows.Forms.Keys.F4) Then
+            bResult = False
+            Me.Close()
+        End If
+    End Sub
+
+    Private Sub frmSQLdb_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+        On Error Resume Next
+
+        Me.Text = UIStrings.SStr(UIStrings.safStrings.sdb_caption)
+        Me.BackColor = System.Drawing.ColorTranslator.FromOle(SAFFormBase.BackgroundColor)
+
+        bResult = False
+
+        cmdOK.Text = UIStrings.SStr(UIStrings.safStrings.str_cmdOK)
+        cmdCancel.Text = UIStrings.SStr(UIStrings.safStrings.str_cmdCancel)
+        lblServer.Text = UIStrings.SStr(UIStrings.safStrings.sdb_server)
+        lblUser.Text = UIStrings.SStr(UIStrings.safStrings.sdb_user)
+        lblPassword.Text = UIStrings.SStr(UIStrings.safStrings.sdb_password)
+
+        ' Blanked under mNoChange so the caller's preset values survive until Init copies them
+        ' back in.
+        mNoChange = True
+        cmbServer.Text = ""
+        txUser.Text = ""
+        txPassword.Text = ""
+        mNoChange = False
+        cmdShow.Text = UIStrings.SStr(UIStrings.safStrings.sdb_showlist)
+
+        ' A missing key defaults to the current position, so it is unchanged. A non-numeric value
+        ' fails CInt, and that assignment is skipped.
+        Me.Left = VB6TwipsToPixelsX(CInt(SSMGlobal.Settings.SettingsValue("SelectSQLDBLeft", System.Convert.ToString(VB6PixelsToTwipsX(Me.Left)))))
+        Me.Top = VB6TwipsToPixelsY(CInt(SSMGlobal.Settings.SettingsValue("SelectSQLDBTop", System.Convert.ToString(VB6PixelsToTwipsY(Me.Top)))))
+        Me.Height = VB6TwipsToPixelsY(CInt(SSMGlobal.Settings.SettingsValue("SelectSQLDBHeight", System.Convert.ToString(VB6PixelsToTwipsY(Me.Height)))))
+        Me.Width = VB6TwipsToPixelsX(CInt(SSMGlobal.Settings.SettingsValue("SelectSQLDBWidth", System.Convert.ToString(VB6PixelsToTwipsX(Me.Width)))))
+
+        EnableBtns()
+
+        ' Runs last so the preset fields override the blanked boxes.
+        Init()
+    End Sub
+
+    Public Function Init() As Boolean
+
+        mNoChange = True
+
+        InitServerList()
+        'try to set default text, if exists. (try if default satisfies criteria of active instances list )
+        cmbServer.Text = SQLServer
+
+        txUser.Text = SQLUser
+        txPassword.Text = SQLPass
+        EnableBtns()
+
+        mNoChange = False
+
+        Return True
+
+    End Function
+
+    Public ReadOnly Property Result() As Boolean
+        Get
+            Return bResult
+        End Get
+    End Property
+
+    Private Sub DBList_DoubleClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles DBList.DoubleClick
+        If cmdOK.Enabled Then cmdOK_Click(cmdOK, New System.EventArgs())
+    End Sub
+
+    Private Sub EnableBtns()
+        On Error Resume Next
+
+        'reset acceptButton
+        Me.AcceptButton = Nothing
+        'Log Button enabling
+        cmdOK.Enabled = mLogged And DBList.Items.Count > 0
+        ' set acceptButton if needed
+        If mLogged And Me.ActiveControl Is DBList And DBList.Items.Count > 0 Then
+            Me.AcceptButton = cmdOK
+            Exit Sub
+        End If
+
+        ' Show becomes the accept button only for consistent credentials: both empty or both
+        ' filled. A user name with no password gives Enter no action.
+        If Not mLogged And ((SQLUser = "" And SQLPass = "") Or (SQLUser <> "" And SQLPass <> "")) Then
+            Me.AcceptButton = cmdShow
+        End If
+
+    End Sub
+
+    Private Sub txPassword_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txPassword.TextChanged
+        If isInitialized = False Then Exit Sub
+        If mNoChange = True Then Exit Sub
+        SQLPass = Trim(txPassword.Text)
+        'Log Button enabling
+        EnableBtns()
+    End Sub
+
+    Private Sub txPassword_Enter(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txPassword.Enter
+        If Len(txPassword.Text) > 0 Then
+            txPassword.SelectionStart = 0
+            txPassword.SelectionLength = Len(txPassword.Text)
+        End If
+    End Sub
+
+    Private Sub txUser_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txUser.TextChanged
+        If isInitialized = False Then Exit Sub
+        If mNoChange = True Then Exit Sub
+        SQLUser = Trim(txUser.Text)
+        'Log Button enabling
+        EnableBtns()
+    End Sub
+
+    Private Sub txUser_Enter(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txUser.Enter
+        If Len(txUser.Text) > 0 Then
+            txUser.SelectionStart = 0
+            txUser.SelectionLength = Len(txUser.Text)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' History is read under the "Default" settings user so it is shared. Because errors resume,
+    ''' the user is always restored at the end.
+    ''' </summary>
+    Private Sub InitServerList()
+        Dim aVal As String
+        Dim depth As Integer
+        Dim i As Integer
+        Dim saveUser As String = ""
+        aVal = ""
+        saveUser = SSMGlobal.Settings.User
+        SSMGlobal.Settings.User = "Default"
+        On Error Resume Next
+
+        If IsNumeric(SSMGlobal.Settings.SettingsValue("HistoryLen", "10")) Then
+            depth = CInt(SSMGlobal.Settings.SettingsValue("HistoryLen", "10"))
+        Else
+            depth = 10
+        End If
+        ' initialize combo box
+        cmbServer.Items.Clear()
+        ' 0 falls back to 10 and anything over 100 is capped at 100. A negative value reads
+        ' nothing.
+        If depth = 0 Then depth = 10
+        If depth > 100 Then depth = 100
+
+        For i = 1 To depth
+            'server
+            aVal = SSMGlobal.Settings.SettingsValue("SRV_" + Convert.ToString(i))
+            ' The first empty slot ends the list, so entries after a gap are not loaded.
+            If aVal = "" Then Exit For
+            cmbServer.Items.Add(New ComboBoxItem(aVal, Nothing))
+        Next
+        SSMGlobal.Settings.User = saveUser
+    End Sub
+
+    ''' <summary>
+    ''' Writes newServer to SRV_1 and shifts the other combo entries down, skipping duplicates, up
+    ''' to SRV_depth. For example, with depth 3, items A,B,C and new B, the result is SRV_1=B,
+    ''' SRV_2=A, SRV_3=C.
+    ''' </summary>
+    Private Sub CheckServerList(ByVal newServer As String)
+        Dim aVal As String
+        Dim depth As Integer
+        Dim i As Integer
+        Dim saveUser As String = ""
+        aVal = ""
+        saveUser = SSMGlobal.Settings.User
+        SSMGlobal.Settings.User = "Default"
+        depth = SSMGlobal.Settings.SettingsValue("HistoryLen", "10")
+        If depth = 0 Then depth = 10
+        'save the new
+        SSMGlobal.Settings.SettingsValue("SRV_1") = newServer
+        ' backup everything
+        Dim j As Integer = 2
+        For i = 0 To cmbServer.Items.Count - 1
+            aVal = cmbServer.Items(i).ToString()
+
+            ' Option Compare Text makes this case-insensitive, so "SRV1" and "srv1" count as the
+            ' same server.
+            If aVal <> newServer Then
+                'save
+                SSMGlobal.Settings.SettingsValue("SRV_" + Convert.ToString(j)) = aVal
+
+                If j < depth Then
+                    j = j + 1
+                Else
+                    Exit For
+                End If
+            End If
+        Next
+
+        SSMGlobal.Settings.User = saveUser
+    End Sub
+End Class
