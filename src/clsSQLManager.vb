@@ -22,9 +22,8 @@ Sel.User.Text = UserID
 Sel.Password.Text = PWD
 Sel.ShowDialog()
 mConnection = Sel.tCN
-' The dialog returns no result of its own, so success means only that it left a
-' connection.
-bRet = (mConnection Is Nothing = False)
+' A failed try leaves a connection that never opened, so the logon's own flag tells success.
+bRet = Sel.isLogged
 Else
 bRet = Sel.Logon(DataBase, UserID, PWD, True)
 mConnection = Sel.tCN

@@ -353,8 +353,11 @@ Friend Class frmSQLManager
                 StartTimer()
                 Set_Buttons()
 
+                ' Window messages are handled while waiting, so Break, Ctrl+Q and the duration
+                ' timer are reached while the query runs.
                 While Not tResult.IsCompleted
                     System.Threading.Thread.Sleep(100)
+                    Application.DoEvents()
                 End While
 
                 StopTimer()
@@ -618,11 +621,10 @@ E_GetLine:
     End Function
 
     Private Sub Set_Buttons()
-        ' ToolStripItemCollection looks up keys without regard to case, so "open" finds the item
-        ' named Open.
-        tlbTools.Items("open").Enabled = Not isRunning
-        tlbTools.Items("run").Enabled = Not isRunning
-        tlbTools.Items("break").Enabled = isRunning
+        ' The keys are the items' names as written: Mono's ToolStripItemCollection matches case.
+        tlbTools.Items("Open").Enabled = Not isRunning
+        tlbTools.Items("Run").Enabled = Not isRunning
+        tlbTools.Items("Break").Enabled = isRunning
     End Sub
 
     Private Sub Status(Optional ByRef Msg As String = "", Optional ByRef Recs As Integer = 0, Optional ByRef Duration As Date = Nothing)
@@ -708,6 +710,14 @@ E_GetLine:
                 If isRunning Then
                     tSQLCMD.Cancel()
                     StopTimer()
+                End If
+            Case Is = "Find", "FindNext"
+                ' The same searches as Ctrl+F and F3 in the focused pane.
+                Dim searchKey As New KeyEventArgs(If(e.ClickedItem.Name = "Find", Keys.Control Or Keys.F, Keys.F3))
+                If Me.ActiveControl.Name = "splitSQL" AndAlso splitSQL.ActiveControl.Name = "dgResult" Then
+                    dgResult_KeyDown(dgResult, searchKey)
+                Else
+                    txQuery_KeyDown(txQuery, searchKey)
                 End If
         End Select
         Set_Buttons()
