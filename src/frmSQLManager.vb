@@ -126,7 +126,8 @@ Friend Class frmSQLManager
                 ElseIf eventArgs.Control Then
                     Select Case KeyCode
                         Case System.Windows.Forms.Keys.Tab
-                            If Me.ActiveControl.Name = "txQuery" Then
+                            ' Focus in a pane makes the split container the form's ActiveControl.
+                            If Me.ActiveControl.Name = "splitSQL" AndAlso splitSQL.ActiveControl.Name = "txQuery" Then
                                 If dgResult.Visible Then
                                     KeyCode = 0
                                     dgResult.Focus()

@@ -39,18 +39,29 @@ Friend Module UI
     End Sub
 
     ''' <summary>
-    ''' Once a visible form that fits shows, act on it. A failing step hides every open form, so
-    ''' that the modal loops end and Run reports the failure.
+    ''' Once a visible form that fits shows, act on it.
     ''' </summary>
     Public Sub WhenShown(Of T As Form)(act As Action(Of T), Optional fits As Func(Of T, Boolean) = Nothing)
+        Dim found As T = Nothing
+        WhenReady(Function()
+                      found = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso (fits Is Nothing OrElse fits(f)))
+                      Return found IsNot Nothing
+                  End Function,
+                  Sub() act(found))
+    End Sub
+
+    ''' <summary>
+    ''' Acts once ready says so, from a timer of the UI thread. A failing step hides every open
+    ''' form, so that the modal loops end and Run reports the failure.
+    ''' </summary>
+    Public Sub WhenReady(ready As Func(Of Boolean), act As Action)
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick,
             Sub()
-                Dim found As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso (fits Is Nothing OrElse fits(f)))
-                If found Is Nothing Then Return
+                If Not ready() Then Return
                 timer.Dispose()
                 Try
-                    act(found)
+                    act()
                 Catch ex As Exception
                     If mStepFailure Is Nothing Then mStepFailure = ex
                     For Each open As Form In Application.OpenForms.Cast(Of Form).ToList()
@@ -73,12 +84,12 @@ Friend Module UI
     End Sub
 
     ''' <summary>
-    ''' Answers the next file dialog or input box: types text into its first field and accepts.
+    ''' Answers the next file dialog or input box: types text into its name field and accepts.
     ''' </summary>
     Public Sub Answer(text As String)
         WhenShown(Of Form)(
             Sub(dialog)
-                dialog.Controls.Cast(Of Control)().First(Function(c) TypeOf c Is TextBox OrElse TypeOf c Is ComboBox).Text = text
+                dialog.Controls.Cast(Of Control)().Last(Function(c) c.GetType() Is GetType(TextBox) OrElse c.GetType() Is GetType(ComboBox)).Text = text
                 CType(dialog.AcceptButton, Button).PerformClick()
             End Sub, Function(f) Not f.GetType().FullName.StartsWith("Mellaria"))
     End Sub
@@ -104,8 +115,15 @@ Friend Module UI
         End If
     End Sub
 
+    ''' <summary>
+    ''' A toolbar button clicked: its tool strip raises ItemClicked, as a mouse click makes it do.
+    ''' </summary>
+    Public Sub Click(item As ToolStripItem)
+        Raise(item.Owner, "OnItemClicked", New ToolStripItemClickedEventArgs(item))
+    End Sub
+
     Public Sub Raise(receiver As Control, method As String, args As EventArgs)
-        GetType(Control).GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(receiver, {args})
+        receiver.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(receiver, {args})
     End Sub
 
     ''' <summary>
