@@ -10,6 +10,12 @@ Public Class LogonTests
         Return items.Cast(Of Object)().Select(Function(item) item.ToString()).ToList()
     End Function
 
+    Private Shared Sub FillIn(logon As SAFLogon, source As String, userPassword As String)
+        logon.DataSource.Text = source
+        logon.User.Text = Login
+        logon.Password.Text = userPassword
+    End Sub
+
     <Fact>
     Public Sub Start_ShowsLastUserAndHistoryInEstonian_AndCancelEndsTheProgram()
         ClearSettings()
@@ -38,9 +44,7 @@ Public Class LogonTests
         Run(Sub()
                 WhenShown(Of SAFLogon)(
                     Sub(logon)
-                        logon.DataSource.Text = DataSource
-                        logon.User.Text = Login
-                        logon.Password.Text = Password
+                        FillIn(logon, DataSource, Password)
                         WhenShown(Of frmSQLManager)(
                             Sub(window)
                                 caption = window.Text
@@ -133,9 +137,7 @@ Public Class LogonTests
                 Dim first As New SAFLogon
                 WhenShown(Of SAFLogon)(
                     Sub(logon)
-                        logon.DataSource.Text = DataSource
-                        logon.User.Text = Login
-                        logon.Password.Text = Password
+                        FillIn(logon, DataSource, Password)
                         WhenShown(Of frmSQLdb)(
                             Sub(browser)
                                 Assert.Equal({Server, Login, Password}, {browser.cmbServer.Text, browser.txUser.Text, browser.txPassword.Text})
@@ -157,9 +159,7 @@ Public Class LogonTests
                 Dim second As New SAFLogon
                 WhenShown(Of SAFLogon)(
                     Sub(logon)
-                        logon.DataSource.Text = Server & "\tempdb"
-                        logon.User.Text = Login
-                        logon.Password.Text = "wrong"
+                        FillIn(logon, Server & "\tempdb", "wrong")
                         WhenShown(Of frmSQLdb)(
                             Sub(browser)
                                 Assert.Equal({Server}, Texts(browser.cmbServer.Items))

@@ -11,12 +11,12 @@ fi
 bash "$top/stubs/start-sqlserver.sh"
 dotnet build -nologo -v q "$top/tests/SAFSQLManager.Tests.vbproj"
 
-display=:$((90 + RANDOM % 9))
-Xvfb "$display" -screen 0 1280x1024x24 >/dev/null 2>&1 &
+settings=$(mktemp -d)   # the settings file of this run's own user
+Xvfb -displayfd 3 -screen 0 1280x1024x24 3>"$settings/display" >/dev/null 2>&1 &
 xvfb=$!
 trap 'kill $xvfb 2>/dev/null || true; rm -rf "$settings"' EXIT
-settings=$(mktemp -d)   # the settings file of this run's own user
-sleep 1
+for _ in $(seq 50); do [ -s "$settings/display" ] && break; sleep 0.1; done
+display=:$(cat "$settings/display")
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 set +e
 DISPLAY=$display XDG_CONFIG_HOME=$settings MONO_IOMAP=all \

@@ -1,3 +1,5 @@
+' Part of the SQL Server stand-in (stubs/, see Program.vb), which hands SqlClient's SQL to PostgreSQL.
+
 Imports System.Net.Security
 Imports System.Net.Sockets
 Imports System.Text.RegularExpressions

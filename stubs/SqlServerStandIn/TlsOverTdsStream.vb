@@ -1,3 +1,5 @@
+' Part of the SQL Server stand-in (stubs/, see Program.vb), which hands SqlClient's SQL to PostgreSQL.
+
 ''' <summary>
 ''' SqlClient carries the TLS handshake inside PRELOGIN packets: while Wrapped is set, reads take
 ''' the payload of those packets and writes are sent as such packets. Afterwards the bytes pass
