@@ -7,7 +7,8 @@ Imports System.Windows.Forms
 
 ''' <summary>
 ''' Message box form: ShowBox sets up the buttons, prompt and size without showing the form, and
-''' the pressed button's result is left in Clicked when the form hides itself.
+''' the pressed button's result is left in Clicked when it ends the modal form through its
+''' DialogResult, which hides the form rather than disposing it.
 ''' </summary>
 Friend Class frmMsgBox
 	Inherits Mellaria.SAF.SAFCompNET.SAFIForm
@@ -97,19 +98,20 @@ Friend Class frmMsgBox
 	
        Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
            Clicked = CType(cmdCancel.Tag, Mellaria.SAF.SAFTypeLibNET.SAFMsgBoxResult)
-           ' Hiding rather than disposing leaves the form and Clicked available to the caller.
-           Me.Visible = False
+           ' Ending through DialogResult hides rather than disposes the form, leaving Clicked
+           ' available to the caller.
+           Me.DialogResult = CType(Clicked, System.Windows.Forms.DialogResult)
        End Sub
 
        Private Sub cmdNo_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdNo.Click
            Clicked = CType(cmdNo.Tag, Mellaria.SAF.SAFTypeLibNET.SAFMsgBoxResult)
 
-           Me.Visible = False
+           Me.DialogResult = CType(Clicked, System.Windows.Forms.DialogResult)
        End Sub
 
        Private Sub cmdYes_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdYes.Click
            Clicked = CType(cmdYes.Tag, Mellaria.SAF.SAFTypeLibNET.SAFMsgBoxResult)
-           Me.Visible = False
+           Me.DialogResult = CType(Clicked, System.Windows.Forms.DialogResult)
        End Sub
 
        ''' <summary>
@@ -185,7 +187,7 @@ Friend Class frmMsgBox
                                Clicked = CType(ctl.Tag, Mellaria.SAF.SAFTypeLibNET.SAFMsgBoxResult)
 							' A Tag of -1 records the result but leaves the form open.
 							If Clicked <> -1 Then
-								Me.Visible = False
+								Me.DialogResult = CType(Clicked, System.Windows.Forms.DialogResult)
 							End If
 							Exit For
 						End If

@@ -132,6 +132,7 @@ Public Class QueryWindowTests
                     AnswerMessage(answer, Sub(box) Assert.Equal("Fail on olemas - kas kirjutada üle?", box.lblPrompt.Text))
                     Click(window.Save)
                     Assert.Equal(If(answer = "&Ei", "select 2", "select 3"), File.ReadAllText(script))
+                    Assert.True(window.Enabled)
                 Next
             End Sub)
     End Sub
@@ -156,6 +157,7 @@ Public Class QueryWindowTests
                 AnswerMessage("&Jah")
                 Click(window.Save)
                 Assert.Equal({"i;s;n;d", "2;;0.125;"}, File.ReadAllLines(results))
+                Assert.True(window.Enabled)
             End Sub)
     End Sub
 

@@ -18,9 +18,9 @@ trap 'kill $xvfb 2>/dev/null || true; rm -rf "$settings"' EXIT
 for _ in $(seq 50); do [ -s "$settings/display" ] && break; sleep 0.1; done
 display=:$(cat "$settings/display")
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
-set +e
+set +e   # -noappdomain: unloading the tests' AppDomain at the end makes Mono abort its threads, which can hang the runner
 DISPLAY=$display XDG_CONFIG_HOME=$settings MONO_IOMAP=all \
-  mono "$runner" "$top/tests/bin/Debug/net48/SAFSQLManager.Tests.dll" -noshadow | tee "$settings/output"
+  mono "$runner" "$top/tests/bin/Debug/net48/SAFSQLManager.Tests.dll" -noshadow -noappdomain | tee "$settings/output"
 status=${PIPESTATUS[0]}
 set -e
 summary=$(grep -o 'Total: [0-9]*, Errors: [0-9]*, Failed: [0-9]*' "$settings/output" | tail -1)
