@@ -30,7 +30,7 @@ Partial Public Class SAFLogon
             Return
         End If
         On Error GoTo error_Renamed
-        Me.Hide()
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
 
         Return
 error_Renamed:
@@ -52,7 +52,7 @@ error_Renamed:
         System.Windows.Forms.Application.DoEvents()
 
         If Logon(DataSource.Text, Trim(User.Text), Trim(Password.Text)) Then
-            Me.Hide()
+            Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Else
             GoTo error_Renamed
         End If
@@ -177,8 +177,6 @@ error_Renamed:
 
     Private Sub SAFLogon_FormClosed(sender As System.Object, e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         On Error GoTo error_Renamed
-        isLogged = False
-        tCN = Nothing
         Return
 error_Renamed:
         ErrorHandler("SAFLogon.Form_Unload")

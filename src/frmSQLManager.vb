@@ -861,10 +861,9 @@ E_GetLine:
                     If tQuerySearchString = "" Then
                         SearchWithDialog(False)
                     Else
-                        ' The 0-based end of the selection is passed as a 1-based start. For
-                        ' example, a 3-character match at SelectionStart 4 gives 7, the 1-based
-                        ' position of that match's last character.
-                        SearchInText(tQuerySearchString, txQuery.SelectionStart + txQuery.SelectionLength)
+                        ' The search goes on from the 1-based position just after the selection.
+                        ' For example, a 3-character match at SelectionStart 4 gives 8.
+                        SearchInText(tQuerySearchString, txQuery.SelectionStart + txQuery.SelectionLength + 1)
                     End If
             End Select
         End If

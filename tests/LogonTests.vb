@@ -185,6 +185,9 @@ Public Class LogonTests
                 Assert.True(New clsSQLManager().Logon(DataSource, Login, Password))
                 Assert.False(New clsSQLManager().Logon(DataSource, Login, "wrong"))
 
+                ' The calling program's own window, which the modal logon disables while it shows.
+                Dim caller As New Form
+                caller.Show()
                 ' A failed try in the dialog, then Cancel.
                 WhenShown(Of SAFLogon)(
                     Sub(logon)
@@ -194,10 +197,12 @@ Public Class LogonTests
                         logon.CmdCancel.PerformClick()
                     End Sub)
                 Assert.False(New clsSQLManager().Logon(DataSource, Login, "wrong", ShowDialog:=True))
+                Assert.True(caller.Enabled)
 
                 WhenShown(Of SAFLogon)(Sub(logon) logon.cmdOK.PerformClick())
                 Dim manager As New clsSQLManager
                 Assert.True(manager.Logon(DataSource, Login, Password, ShowDialog:=True))
+                Assert.True(caller.Enabled)
                 manager.Show()
                 Dim window As frmSQLManager = Application.OpenForms.OfType(Of frmSQLManager)().Single()
                 Assert.Equal("SQL Manager - localhost\demo - saf", window.Text)

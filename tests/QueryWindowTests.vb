@@ -175,7 +175,7 @@ Public Class QueryWindowTests
                 Assert.Equal(sql.IndexOf("xabc") + 1, window.txQuery.SelectionStart)
                 AnswerMessage("&OK", Sub(box) Assert.Equal("No more matching results", box.txtPrompt.Text))
                 Press(window.txQuery, Keys.F3)
-                window.txQuery.Select(1, 0)
+                window.txQuery.Select(0, 0)
                 Click(window.FindNext)
                 Assert.Equal(sql.IndexOf("abc"), window.txQuery.SelectionStart)
                 Answer("zzz")
