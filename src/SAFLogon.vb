@@ -175,13 +175,6 @@ error_Renamed:
         Init()
     End Sub
 
-    Private Sub SAFLogon_FormClosed(sender As System.Object, e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
-        On Error GoTo error_Renamed
-        Return
-error_Renamed:
-        ErrorHandler("SAFLogon.Form_Unload")
-    End Sub
-
     ''' <summary>
     ''' Blocks closing while a logon is running.
     ''' </summary>
