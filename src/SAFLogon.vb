@@ -80,7 +80,8 @@ error_Renamed:
         ' Keeps FormClosing from closing the form while the connection is being made.
         dontUnload = True
 
-        If LoadDB(DataBase) Then
+        ' An Access database sets no SQL server or base, so it is refused like a path.
+        If LoadDB(DataBase) AndAlso mDBType <> DBTypeEnum.SAFDBTypeMDB Then
             builder = New SqlConnectionStringBuilder()
             With builder
                 .DataSource = mSQLServer
@@ -122,7 +123,7 @@ error_Renamed:
             isLogged = True
             conn = Nothing
         End If
-        ' Reached when LoadDB refuses the entry. loginCount goes 0 to 1 to 2, and the third
+        ' Reached when the entry is refused. loginCount goes 0 to 1 to 2, and the third
         ' refusal closes the form.
         If Not isLogged Then
             If loginCount < maxLogins - 1 Then

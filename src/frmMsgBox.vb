@@ -124,7 +124,8 @@ Friend Class frmMsgBox
            On Error Resume Next
 
            If (mButtons And &H300) = &H0 Then
-               mDefaultButton = "cmdYes"
+               ' Retry/Cancel hides cmdYes, so its first button is cmdNo.
+               mDefaultButton = If((mButtons And &H7) = &H5, "cmdNo", "cmdYes")
            ElseIf (mButtons And &H300) = &H100 Then
                If tShowHelp = 2 Then
                    cmdHelp.Select()
@@ -441,7 +442,9 @@ L0:
            If lblPrompt.Width > c_maxLWidth Then
                viewPortSize = System.Windows.Forms.TextRenderer.MeasureText(sReportString, System.Drawing.SystemFonts.MessageBoxFont, New System.Drawing.Size(c_maxLWidth, 0), System.Windows.Forms.TextFormatFlags.TextBoxControl Or System.Windows.Forms.TextFormatFlags.WordBreak)
            Else
-               viewPortSize = System.Windows.Forms.TextRenderer.MeasureText(Me.CreateGraphics(), sReportString, System.Drawing.SystemFonts.MessageBoxFont, New System.Drawing.Size(c_maxLWidth, c_maxLHeight), System.Windows.Forms.TextFormatFlags.TextBoxControl Or System.Windows.Forms.TextFormatFlags.WordBreak Or System.Windows.Forms.TextFormatFlags.LeftAndRightPadding)
+               Using measure As System.Drawing.Graphics = Me.CreateGraphics()
+                   viewPortSize = System.Windows.Forms.TextRenderer.MeasureText(measure, sReportString, System.Drawing.SystemFonts.MessageBoxFont, New System.Drawing.Size(c_maxLWidth, c_maxLHeight), System.Windows.Forms.TextFormatFlags.TextBoxControl Or System.Windows.Forms.TextFormatFlags.WordBreak Or System.Windows.Forms.TextFormatFlags.LeftAndRightPadding)
+               End Using
            End If
            lblPrompt.AutoSize = False
            lblPrompt.Width = viewPortSize.Width

@@ -322,10 +322,10 @@ Friend Class frmSQLManager
 
 
         Dim results() As String
-        ' The delimiter is the text GO followed by CRLF, matched case-sensitively wherever it
-        ' occurs. Because mQuery was trimmed, a final GO with no line after it stays inside the
-        ' last batch.
-        results = Split(mQuery, "GO" + vbCrLf)
+        ' The delimiter is a line of its own that holds GO followed by CRLF, matched
+        ' case-sensitively. Because mQuery was trimmed, a final GO with no line after it stays
+        ' inside the last batch.
+        results = System.Text.RegularExpressions.Regex.Split(mQuery, "^GO" + vbCrLf, System.Text.RegularExpressions.RegexOptions.Multiline)
         ' With at least one delimiter, every batch runs through ExecuteNonQuery. No rows reach the
         ' grid in this mode; only server messages appear in the text pane.
         If UBound(results) > 0 Then
@@ -450,10 +450,10 @@ Err_LOADSQL:
         '   if no file assigned then
         '       ask for file and then save
         On Error GoTo Err_SaveSQL
+        Dim F As IO.StreamWriter
         If mFileName = "" Then
             SaveSQL = SaveSQLAs(OverWrite)
         Else
-            Dim F As IO.StreamWriter
             ' False truncates any existing file; StreamWriter writes UTF-8 without a byte order
             ' mark by default.
             F = New IO.StreamWriter(mFileName, False)
@@ -461,8 +461,14 @@ Err_LOADSQL:
             F.Close()
             SaveSQL = True
         End If
+        Exit Function
 
 Err_SaveSQL:
+        ' The failure is shown, and a writer that a failed write left open is closed.
+        SAFMsgBox(Err.Description, SAFMsgBoxStyle.Exclamation, "SAF SQL Manager")
+        On Error GoTo -1
+        On Error Resume Next
+        If F IsNot Nothing Then F.Close()
     End Function
 
     Private Function SaveSQLAs(Optional ByRef OverWrite As Boolean = False) As Boolean
@@ -499,6 +505,11 @@ Err_SaveSQL:
 
         Exit Function
 Err_SaveSQLAs:
+        ' The failure is shown, and a writer that a failed write left open is closed.
+        SAFMsgBox(Err.Description, SAFMsgBoxStyle.Exclamation, "SAF SQL Manager")
+        On Error GoTo -1
+        On Error Resume Next
+        If mSQLWriter IsNot Nothing Then mSQLWriter.Close()
     End Function
 
     Private Function SaveResult() As Boolean
@@ -565,6 +576,8 @@ Err_SaveSQLAs:
         SaveResult = True
         Exit Function
 e_Save_result:
+        ' The failure is shown; no writer is open yet when an error gets here.
+        SAFMsgBox(Err.Description, SAFMsgBoxStyle.Exclamation, "SAF SQL Manager")
     End Function
 
     Private Function GetLine(ByRef DG As DataGridView, Optional ByRef RS As DataRow = Nothing) As String
@@ -634,7 +647,8 @@ E_GetLine:
         '-------------------------------------------------------------------------
         message.Text = Msg
         records.Text = If(Recs = 0, "", "  Records:" & CStr(Recs))
-        durations.Text = If(Duration = Date.FromOADate(0), "", VB6Helper.VB6Helper.Vb6Format(Duration, "hh:mm:ss"))
+        ' ToOADate gives 0 for the default Nothing as well as for the OLE base date.
+        durations.Text = If(Duration.ToOADate() = 0, "", VB6Helper.VB6Helper.Vb6Format(Duration, "hh:mm:ss"))
     End Sub
 
     Private Sub Status_D(ByRef Duration As Date)

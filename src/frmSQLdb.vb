@@ -35,6 +35,9 @@ Friend Class frmSQLdb
         If isInitialized = False Then Exit Sub
         If mNoChange = True Then Exit Sub
         SQLServer = Trim(cmbServer.Text)
+        ' The listed databases came from the server named before, so a new name drops them.
+        mLogged = False
+        DBList.Items.Clear()
         'Log Button enabling
         EnableBtns()
     End Sub
@@ -153,49 +156,56 @@ Friend Class frmSQLdb
                 ' Set only after Open succeeds; EnableBtns enables OK only when this is True.
                 mLogged = True
 
-                scmString = New SqlCommand("", cnSQLConnect)
-                SrvList = New List(Of String)
+                ' A query that fails after Open is reported in the same way, and the list is
+                ' still ended and the cursor reset below.
+                Try
+                    scmString = New SqlCommand("", cnSQLConnect)
+                    SrvList = New List(Of String)
 
-                i = 37
-                If SQLUser = "" Then
-                    i = 38
-                    scmString.CommandText = "SELECT SUser_SName() AS Name"
-                    i = 39
-                    ActiveUserName = scmString.ExecuteScalar().ToString()
-                    i = 40
-                Else
-                    i = 41
-                    ActiveUserName = SQLUser
-                    i = 42
-                End If
-                i = 43
-                scmString.CommandText = "select name as database_name from master.dbo.sysdatabases order by name"
-                drmString = scmString.ExecuteReader()
-                i = 44
-                If drmString.HasRows = True Then
-                    i = 45
-                    While drmString.Read()
-                        i = 46
-                        ' Names are buffered and the reader closed before the list box is filled.
-                        SrvList.Add(drmString("database_name").ToString())
-                        i = 47
-                    End While
-                    i = 48
-                    drmString.Close()
-                    i = 49
-                    For Each Server In SrvList
-                        i = 50
-                        Try
-                            i = 51
-                            DBList.Items.Add(Server)
-                            i = 52
-                        Catch DBEx As Exception
-                            i = 53
-                        End Try
-                        i = 54
-                    Next
-                    i = 55
-                End If
+                    i = 37
+                    If SQLUser = "" Then
+                        i = 38
+                        scmString.CommandText = "SELECT SUser_SName() AS Name"
+                        i = 39
+                        ActiveUserName = scmString.ExecuteScalar().ToString()
+                        i = 40
+                    Else
+                        i = 41
+                        ActiveUserName = SQLUser
+                        i = 42
+                    End If
+                    i = 43
+                    scmString.CommandText = "select name as database_name from master.dbo.sysdatabases order by name"
+                    drmString = scmString.ExecuteReader()
+                    i = 44
+                    If drmString.HasRows = True Then
+                        i = 45
+                        While drmString.Read()
+                            i = 46
+                            ' Names are buffered and the reader closed before the list box is filled.
+                            SrvList.Add(drmString("database_name").ToString())
+                            i = 47
+                        End While
+                        i = 48
+                        drmString.Close()
+                        i = 49
+                        For Each Server In SrvList
+                            i = 50
+                            Try
+                                i = 51
+                                DBList.Items.Add(Server)
+                                i = 52
+                            Catch DBEx As Exception
+                                i = 53
+                            End Try
+                            i = 54
+                        Next
+                        i = 55
+                    End If
+                Catch SQLEx As Exception
+                    TempStr = SQLEx.Message
+                    SSMGlobal.SAFMsgBox(UIStrings.SStr(UIStrings.safStrings.str_ErrSQLConnectionFailure) & vbCrLf & TempStr, SAFMsgBoxStyle.vbOKOnly + SAFMsgBoxStyle.vbExclamation, "", "", 0)
+                End Try
                 i = 56
             End With
             i = 57
@@ -408,7 +418,8 @@ ShowDBDone:
         aVal = ""
         saveUser = SSMGlobal.Settings.User
         SSMGlobal.Settings.User = "Default"
-        depth = SSMGlobal.Settings.SettingsValue("HistoryLen", "10")
+        ' As in InitServerList, a value that is not a number gives 10.
+        If IsNumeric(SSMGlobal.Settings.SettingsValue("HistoryLen", "10")) Then depth = SSMGlobal.Settings.SettingsValue("HistoryLen", "10")
         If depth = 0 Then depth = 10
         'save the new
         SSMGlobal.Settings.SettingsValue("SRV_1") = newServer

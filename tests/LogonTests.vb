@@ -84,6 +84,13 @@ Public Class LogonTests
                 Assert.Equal("tempdb", logon.tCN.Database)
                 Assert.False(SSMGlobal.g_Synchronous_Execute)
 
+                ' An Access database names no SQL server, so it is refused, not joined to the last one.
+                Dim access As String = Path.Combine(Path.GetTempPath(), "access.safdb")
+                File.WriteAllText(access, "[DataBase]" & vbCrLf & "Type=Access" & vbCrLf & "Path=C:\data\sales.mdb" & vbCrLf)
+                For Each entry As String In {"sales.mdb", access}
+                    Assert.False(logon.Logon(entry, Login, Password, True))
+                Next
+
                 Dim refused As New SAFLogon
                 WhenShown(Of SAFLogon)(
                     Sub(dialog)
@@ -142,6 +149,12 @@ Public Class LogonTests
                             Sub(browser)
                                 Assert.Equal({Server, Login, Password}, {browser.cmbServer.Text, browser.txUser.Text, browser.txPassword.Text})
                                 browser.cmdShow.PerformClick()
+                                ' Another server name drops the list, which came from the first.
+                                browser.cmbServer.Text = "elsewhere"
+                                Assert.Empty(browser.DBList.Items)
+                                Assert.False(browser.cmdOK.Enabled)
+                                browser.cmbServer.Text = Server
+                                browser.cmdShow.PerformClick()
                                 Assert.Equal({Database, "postgres", "tempdb"}, Texts(browser.DBList.Items))
                                 browser.DBList.SelectedItem = "tempdb"
                                 browser.cmdOK.PerformClick()
@@ -167,6 +180,20 @@ Public Class LogonTests
                                 browser.cmdShow.PerformClick()
                                 Assert.Empty(browser.DBList.Items)
                                 browser.txPassword.Text = Password
+                                ' A list that fails after the logon says why and leaves the dialog working.
+                                Dim owner As New SAFLogon
+                                Assert.True(owner.Logon(Server & "\tempdb", Login, Password, True))
+                                Dim dropped As New SqlClient.SqlCommand("DROP VIEW dbo.sysdatabases", owner.tCN)
+                                dropped.ExecuteNonQuery()
+                                Try
+                                    AnswerMessage("&OK", Sub(box) Assert.Contains("relation ""dbo.sysdatabases"" does not exist", box.txtPrompt.Text))
+                                    browser.cmdShow.PerformClick()
+                                    Assert.Empty(browser.DBList.Items)
+                                    Assert.Equal(Cursors.Default, browser.Cursor)
+                                Finally
+                                    dropped.CommandText = "CREATE VIEW dbo.sysdatabases AS SELECT datname::text AS name FROM pg_database WHERE NOT datistemplate"
+                                    dropped.ExecuteNonQuery()
+                                End Try
                                 browser.cmdShow.PerformClick()
                                 browser.DBList.SelectedItem = Database
                                 Raise(browser.DBList, "OnDoubleClick", EventArgs.Empty)

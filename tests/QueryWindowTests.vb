@@ -56,7 +56,8 @@ Public Class QueryWindowTests
                 Click(window.Run)
                 Assert.Equal("answer", window.dgResult.Columns(0).Name)
 
-                RunQuery(window, "insert into runs values (4)" & vbCrLf & "GO" & vbCrLf & vbCrLf & "GO" & vbCrLf &
+                ' Only a line of its own ends a batch, not a line whose last word ends in GO.
+                RunQuery(window, "insert into runs select a + 3 from runs ALGO" & vbCrLf & "where ALGO.a = 1" & vbCrLf & "GO" & vbCrLf & vbCrLf & "GO" & vbCrLf &
                                  "DO $$ BEGIN RAISE NOTICE 'rows: %', (SELECT count(*) FROM runs); END $$" & vbCrLf & "GO" & vbCrLf)
                 Assert.True(window.txResult.Visible)
                 Assert.StartsWith("rows: 4", window.txResult.Text)
@@ -134,6 +135,18 @@ Public Class QueryWindowTests
                     Assert.Equal(If(answer = "&Ei", "select 2", "select 3"), File.ReadAllText(script))
                     Assert.True(window.Enabled)
                 Next
+
+                ' A file that can't be written is said so, from Ctrl+S and from the Save button.
+                File.Delete(script)
+                Directory.CreateDirectory(script)
+                Dim told As New List(Of String)
+                AnswerMessage("&OK", Sub(box) told.Add(box.txtPrompt.Text))
+                Press(window.txQuery, Keys.Control Or Keys.S)
+                UI.Answer(Path.Combine(Path.GetDirectoryName(script), New String("x"c, 300) & ".sql"))
+                AnswerMessage("&OK", Sub(box) told.Add(box.txtPrompt.Text))
+                Click(window.Save)
+                Assert.Equal(2, told.Count)
+                Assert.Contains(script, told(0))
             End Sub)
     End Sub
 
@@ -158,6 +171,13 @@ Public Class QueryWindowTests
                 Click(window.Save)
                 Assert.Equal({"i;s;n;d", "2;;0.125;"}, File.ReadAllLines(results))
                 Assert.True(window.Enabled)
+
+                ' A file that can't be written is said so.
+                Dim told As String = Nothing
+                Answer(Path.Combine(Path.GetDirectoryName(results), New String("x"c, 300) & ".txt"))
+                AnswerMessage("&OK", Sub(box) told = box.txtPrompt.Text)
+                Click(window.Save)
+                Assert.NotNull(told)
             End Sub)
     End Sub
 
