@@ -69,7 +69,6 @@ error_Renamed:
         Dim conString As String
         Dim errMsg As String
         Dim builder As SqlConnectionStringBuilder
-        Dim conn As SqlConnection
 
         If inAction Then Return False
         isLogged = False
@@ -106,10 +105,9 @@ error_Renamed:
             ' tCN is replaced before Open, so after a failure it holds a connection that never
             ' opened.
             tCN = New SqlConnection
-            conn = tCN
             Try
-                conn.ConnectionString = conString
-                conn.Open()
+                tCN.ConnectionString = conString
+                tCN.Open()
             Catch e As Exception
                 errMsg = e.Message
                 If Not silent Then
@@ -121,7 +119,6 @@ error_Renamed:
             End Try
 
             isLogged = True
-            conn = Nothing
         End If
         ' Reached when the entry is refused. loginCount goes 0 to 1 to 2, and the third
         ' refusal closes the form.
@@ -147,7 +144,7 @@ error_Renamed:
 
         Settings.SettingsValue("LastUser", Nothing) = SAFUserName
         ' Read again, so a language setting changed since Init takes effect.
-        SAFLang = CType(Settings.SettingsValue("Language", CType(SAFLanguageEnum.SAFEstonian, Object)), SAFLanguageEnum)
+        SAFLang = CType(Settings.SettingsValue("Language", SAFLanguageEnum.SAFEstonian), SAFLanguageEnum)
 
         dontUnload = False
         inAction = False
@@ -194,17 +191,13 @@ error_Renamed:
     '--------------------------------------------------------------------------------
     Private Shared Function VBIDE() As Boolean
         ' True when a debugger is attached. Init sets inEXE to the opposite.
-        Dim retval As Boolean
-        retval = False
-        retval = System.Diagnostics.Debugger.IsAttached
-        Return retval
+        Return System.Diagnostics.Debugger.IsAttached
     End Function
     Private Sub Init()
         Dim AutoUser As Boolean
         Dim sDSN As String
         Dim sUser As String
         Dim sBase As String
-        Dim sTmp As String
 
         Dim sPass As String
 
@@ -216,10 +209,6 @@ error_Renamed:
         On Error GoTo error_Renamed
         BackgroundColor = System.Drawing.ColorTranslator.ToOle(System.Drawing.SystemColors.Control)
         Me.BackColor = System.Drawing.ColorTranslator.FromOle(BackgroundColor)
-
-        If Len(System.Environment.UserName) > 0 Then
-            sTmp = System.Environment.UserName
-        End If
 
         inEXE = Not VBIDE()
 
@@ -244,7 +233,7 @@ error_Renamed:
 
         SAFUser = sUser
 
-        SAFLang = CType(Settings.SettingsValue("Language", CType(SAFLanguageEnum.SAFEstonian, Object)), SAFLanguageEnum)
+        SAFLang = CType(Settings.SettingsValue("Language", SAFLanguageEnum.SAFEstonian), SAFLanguageEnum)
 
         Me.Text = SStr(safStrings.str_Logon)
         Label1.Text = SStr(safStrings.str_User) + ":"

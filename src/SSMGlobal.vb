@@ -54,11 +54,11 @@ Module SSMGlobal
         ' ShowDialog is modal, so isLogged and tCN are read only after the logon dialog has been
         ' dismissed.
         vLogon.ShowDialog()
-        If (CType(vLogon, SAFLogon).isLogged) Then
+        If vLogon.isLogged Then
             Dim vSQLManager As clsSQLManager
             vSQLManager = New clsSQLManager
             ' The connection is taken from the logon form before vLogon.Close below.
-            vSQLManager.Connection = CType(vLogon, SAFLogon).tCN
+            vSQLManager.Connection = vLogon.tCN
             vSQLManager.Show(True)
         End If
         vLogon.Close()

@@ -1,7 +1,6 @@
 Option Compare Text
 
 Imports System.Data.SqlClient
-Imports Mellaria.SAF.SAFCompNET
 
 Public Class clsSQLManager
 Private mConnection As SqlConnection
@@ -28,7 +27,7 @@ Else
 bRet = Sel.Logon(DataBase, UserID, PWD, True)
 mConnection = Sel.tCN
 End If
-DirectCast(Sel, SAFFormBase).Close()
+Sel.Close()
 Return bRet
 End Function
 

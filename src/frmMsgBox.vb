@@ -462,7 +462,7 @@ L0:
            If viewPortWidth > lOffset Then
                lWidth = CInt(whiteSpace + ((viewPortWidth - lOffset) / 2))
            Else
-               lWidth = CInt(whiteSpace)
+               lWidth = whiteSpace
            End If
            ' Same example: width 346 + 28 + 6 = 380. The height adds the border and caption size,
            ' plus room for the checkbox when it is shown.
@@ -477,15 +477,15 @@ L0:
                ' A prompt shorter than the icon is centred against it: 20 high gives top 14 + (32
                ' - 20) / 2 = 20. Otherwise the icon is centred against the prompt.
                If lblPrompt.Height < tOffset Then
-                   iconTop = CInt(whiteSpace)
+                   iconTop = whiteSpace
                    tValign = tOffset + (2 * whiteSpace)
-                   lblPrompt.SetBounds(CInt(whiteSpace + iOffset), CInt(whiteSpace + ((tOffset - lblPrompt.Height) / 2)), 0, 0, Windows.Forms.BoundsSpecified.X Or Windows.Forms.BoundsSpecified.Y)
+                   lblPrompt.SetBounds(whiteSpace + iOffset, CInt(whiteSpace + ((tOffset - lblPrompt.Height) / 2)), 0, 0, Windows.Forms.BoundsSpecified.X Or Windows.Forms.BoundsSpecified.Y)
                    txtPrompt.SetBounds(lblPrompt.Left, lblPrompt.Top, lblPrompt.Width, lblPrompt.Height)
                    txtPromptS.SetBounds(lblPrompt.Left, lblPrompt.Top, lblPrompt.Width, lblPrompt.Height)
                Else
                    iconTop = CInt(((viewPortHeight - tOffset) / 2) + whiteSpace)
                    tValign = viewPortHeight + (2 * whiteSpace)
-                   lblPrompt.SetBounds(CInt(whiteSpace + iOffset), whiteSpace, 0, 0, Windows.Forms.BoundsSpecified.X Or Windows.Forms.BoundsSpecified.Y)
+                   lblPrompt.SetBounds(whiteSpace + iOffset, whiteSpace, 0, 0, Windows.Forms.BoundsSpecified.X Or Windows.Forms.BoundsSpecified.Y)
                    txtPrompt.SetBounds(lblPrompt.Left, lblPrompt.Top, lblPrompt.Width, lblPrompt.Height)
                    txtPromptS.SetBounds(lblPrompt.Left, lblPrompt.Top, lblPrompt.Width, lblPrompt.Height)
                End If

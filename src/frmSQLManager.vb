@@ -28,7 +28,7 @@ Friend Class frmSQLManager
             SQLCon = value
             If SQLCon IsNot Nothing Then
                 Dim objConnectionInfo As New SqlConnectionStringBuilder(SQLCon.ConnectionString)
-                Me.Text = "SQL Manager - " + SQLCon.DataSource + "\" + SQLCon.Database + " - " + CStr(objConnectionInfo.UserID)
+                Me.Text = "SQL Manager - " + SQLCon.DataSource + "\" + SQLCon.Database + " - " + objConnectionInfo.UserID
             End If
         End Set
     End Property
@@ -37,7 +37,7 @@ Friend Class frmSQLManager
         ' Requires SQLCon to be set. ReadData only runs after RunSQL has checked this.
         Dim objConnectionInfo As New SqlConnectionStringBuilder(SQLCon.ConnectionString)
 
-        Me.Text = "SQL Manager - " + SQLCon.DataSource + "\" + SQLCon.Database + " - " + CStr(objConnectionInfo.UserID)
+        Me.Text = "SQL Manager - " + SQLCon.DataSource + "\" + SQLCon.Database + " - " + objConnectionInfo.UserID
     End Sub
 
     ''' <summary>
@@ -208,8 +208,8 @@ Friend Class frmSQLManager
         ' when no value is stored.
         l = SSMGlobal.Settings.SettingsValue("SAFSQLMgr.Left", VB6Helper.VB6Helper.VB6PixelsToTwipsX(Me.Left))
         t = SSMGlobal.Settings.SettingsValue("SAFSQLMgr.Top", VB6Helper.VB6Helper.VB6PixelsToTwipsY(Me.Top))
-        h = SSMGlobal.Settings.SettingsValue("SAFSQLMgr.Height", VB6Helper.VB6Helper.VB6PixelsToTwipsY(CInt(Me.Height)))
-        w = SSMGlobal.Settings.SettingsValue("SAFSQLMgr.Width", VB6Helper.VB6Helper.VB6PixelsToTwipsX(CInt(Me.Width)))
+        h = SSMGlobal.Settings.SettingsValue("SAFSQLMgr.Height", VB6Helper.VB6Helper.VB6PixelsToTwipsY(Me.Height))
+        w = SSMGlobal.Settings.SettingsValue("SAFSQLMgr.Width", VB6Helper.VB6Helper.VB6PixelsToTwipsX(Me.Width))
         savedSplit = SSMGlobal.Settings.SettingsValue("SAFSQLMgrNET.Split", 200)
 
         ' Minimum size of 200 twips in each direction.
@@ -227,7 +227,7 @@ Friend Class frmSQLManager
         If t > VB6Helper.VB6Helper.VB6PixelsToTwipsY(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height) - 200 Then
             t = VB6Helper.VB6Helper.VB6PixelsToTwipsY(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height) - 200
         End If
-        Me.SetBounds(CInt((VB6Helper.VB6Helper.VB6TwipsToPixelsX(l))), CInt((VB6Helper.VB6Helper.VB6TwipsToPixelsY(t))), CInt((VB6Helper.VB6Helper.VB6TwipsToPixelsX(w))), CInt((VB6Helper.VB6Helper.VB6TwipsToPixelsY(h))))
+        Me.SetBounds(VB6Helper.VB6Helper.VB6TwipsToPixelsX(l), VB6Helper.VB6Helper.VB6TwipsToPixelsY(t), VB6Helper.VB6Helper.VB6TwipsToPixelsX(w), VB6Helper.VB6Helper.VB6TwipsToPixelsY(h))
 
         If savedSplit < 5 Then savedSplit = 5
         If savedSplit > 95 Then savedSplit = 95
@@ -283,8 +283,8 @@ Friend Class frmSQLManager
         If Me.WindowState = System.Windows.Forms.FormWindowState.Normal Then
             SSMGlobal.Settings.SettingsValue("SAFSQLMgr.Left") = VB6Helper.VB6Helper.VB6PixelsToTwipsX(Me.Left)
             SSMGlobal.Settings.SettingsValue("SAFSQLMgr.Top") = VB6Helper.VB6Helper.VB6PixelsToTwipsY(Me.Top)
-            SSMGlobal.Settings.SettingsValue("SAFSQLMgr.Height") = VB6Helper.VB6Helper.VB6PixelsToTwipsY(CInt(Me.Height))
-            SSMGlobal.Settings.SettingsValue("SAFSQLMgr.Width") = VB6Helper.VB6Helper.VB6PixelsToTwipsX(CInt(Me.Width))
+            SSMGlobal.Settings.SettingsValue("SAFSQLMgr.Height") = VB6Helper.VB6Helper.VB6PixelsToTwipsY(Me.Height)
+            SSMGlobal.Settings.SettingsValue("SAFSQLMgr.Width") = VB6Helper.VB6Helper.VB6PixelsToTwipsX(Me.Width)
         End If
         Dim savedSplit As Integer = splitSQL.SplitterDistance
         SSMGlobal.Settings.SettingsValue("SAFSQLMgrNET.Split") = savedSplit
@@ -344,7 +344,7 @@ Friend Class frmSQLManager
             ' No Multiple sections - ru as usual
             tSQLCMD = SQLCon.CreateCommand
 
-            tSQLCMD.CommandText = (mQuery)
+            tSQLCMD.CommandText = mQuery
             If g_Synchronous_Execute Then
                 ' Sunchronous execution mode
                 SQLReader = tSQLCMD.ExecuteReader
@@ -522,7 +522,6 @@ Err_SaveSQLAs:
         Dim DG As DataGridView
         Dim rw As DataGridViewRow
         Dim dr As DataRow
-        Dim rs As DataTable
 
         On Error GoTo e_Save_result
         ' Take Datagride object into DG
@@ -543,14 +542,12 @@ Err_SaveSQLAs:
         If IO.File.Exists(mResultFileName) Then
             If SAFMsgBox("Selline fail on juba olemas - kas kirjutada üle?", CType(292, SAFMsgBoxStyle), "SAF SQL Manager") <> SAFMsgBoxResult.vbSAFMsgBoxResultYes Then Exit Function
         End If
-        ' convert current grid to dataTable
         F = New IO.StreamWriter(mResultFileName, False)
 
         ' From here on, errors skip only the failing statement, so F.Close still runs after a bad
         ' row.
         On Error Resume Next
 
-        rs = CType(DG.DataSource, DataTable)
         ' Passing Nothing produces the header line of column names.
         x = Trim(GetLine(DG, Nothing))
         If x <> "" Then F.WriteLine(x)
@@ -888,22 +885,15 @@ E_GetLine:
         ' Form closing - save position
         '
         Dim dialogSettings As String
-        Dim currentStep = 1
         Try
-            currentStep = 2
             ' Placement can be read only from an existing window handle. It is stored under the
             ' same key that Load reads.
             If IsHandleCreated Then
                 Dim sett_name = "Dialog." & Me.Name
                 dialogSettings = SAFCompNET.WindowPlacement.GetPlacement(Me.Handle)
-                currentStep = 3
                 SSMGlobal.Settings.SettingsValue(sett_name) = dialogSettings
-                currentStep = 4
             End If
-
-            currentStep = 5
         Catch
-            currentStep = 6
         End Try
     End Sub
 End Class

@@ -62,97 +62,59 @@ Friend Class frmSQLdb
         Dim Server As String = ""
         Dim ConnString As String = ""
         Dim ActiveUserName As String = ""
-        Dim TempStr As String = ""
 
         Dim SrvList As List(Of String)
         Dim scmString As SqlCommand
         Dim drmString As SqlDataReader
 
-        Dim i As Integer = 1
-
         'String Assignments
         SQLServer = Trim(cmbServer.Text)
-        i = 2
         SQLUser = Trim(txUser.Text)
-        i = 3
         SQLPass = Trim(txPassword.Text)
-        i = 4
         ' Strips trailing backslashes, e.g. "host\inst\\" becomes "host\inst".
         While SQLServer.EndsWith("\")
-            i = 5
             SQLServer = SQLServer.Substring(0, SQLServer.Length - 1)
-            i = 6
         End While
 
         'connection
         Dim cnstring As New SqlConnectionStringBuilder()
-        i = 7
         With cnstring
-            i = 8
             .DataSource = SQLServer
-            i = 9
             .ApplicationName = "SAF 7.0"
-            i = 10
             .InitialCatalog = "tempdb"
-            i = 11
             ' With TrustServerCertificate off, the server certificate must validate or Open fails
             ' and the error box is shown.
             .Encrypt = True
-            i = 12
             .TrustServerCertificate = False
-            i = 13
             If SQLUser = "" Or InStr(1, SQLUser, "\", CompareMethod.Binary) > 0 Then
-                i = 14
                 .IntegratedSecurity = True
-                i = 15
             Else
-                i = 16
                 .UserID = SQLUser
-                i = 17
                 .Password = SQLPass
-                i = 18
             End If
-            i = 19
             .Pooling = True
-            i = 20
             ConnString = .ConnectionString
-            i = 21
         End With
-        i = 22
         mLogged = False
-        i = 23
         DBList.Items.Clear()
-        i = 24
         ' Every path must reach EndUpdate: the failure branch calls it before jumping, and the
         ' success path calls it after the loop.
         DBList.BeginUpdate()
-        i = 25
         Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
 
 
-        i = 26
         Using cnSQLConnect As New SqlConnection()
-            i = 27
             With cnSQLConnect
-                i = 28
                 Try
-                    i = 29
                     .ConnectionString = ConnString
-                    i = 30
                     .Open()
-                    i = 31
                 Catch SQLEx As Exception
-                    i = 32
-                    TempStr = SQLEx.Message
-                    i = 33
-                    SSMGlobal.SAFMsgBox(UIStrings.SStr(UIStrings.safStrings.str_ErrSQLConnectionFailure) & vbCrLf & TempStr, SAFMsgBoxStyle.vbOKOnly + SAFMsgBoxStyle.vbExclamation, "", "", 0)
-                    i = 34
+                    SSMGlobal.SAFMsgBox(UIStrings.SStr(UIStrings.safStrings.str_ErrSQLConnectionFailure) & vbCrLf & SQLEx.Message, SAFMsgBoxStyle.vbOKOnly + SAFMsgBoxStyle.vbExclamation, "", "", 0)
                     DBList.EndUpdate()
                     ' The label is inside the Using block, so the connection is still disposed at
                     ' End Using.
                     GoTo ShowDBDone
                 End Try
-                i = 36
                 ' Set only after Open succeeds; EnableBtns enables OK only when this is True.
                 mLogged = True
 
@@ -162,73 +124,43 @@ Friend Class frmSQLdb
                     scmString = New SqlCommand("", cnSQLConnect)
                     SrvList = New List(Of String)
 
-                    i = 37
                     If SQLUser = "" Then
-                        i = 38
                         scmString.CommandText = "SELECT SUser_SName() AS Name"
-                        i = 39
                         ActiveUserName = scmString.ExecuteScalar().ToString()
-                        i = 40
                     Else
-                        i = 41
                         ActiveUserName = SQLUser
-                        i = 42
                     End If
-                    i = 43
                     scmString.CommandText = "select name as database_name from master.dbo.sysdatabases order by name"
                     drmString = scmString.ExecuteReader()
-                    i = 44
                     If drmString.HasRows = True Then
-                        i = 45
                         While drmString.Read()
-                            i = 46
                             ' Names are buffered and the reader closed before the list box is filled.
                             SrvList.Add(drmString("database_name").ToString())
-                            i = 47
                         End While
-                        i = 48
                         drmString.Close()
-                        i = 49
                         For Each Server In SrvList
-                            i = 50
                             Try
-                                i = 51
                                 DBList.Items.Add(Server)
-                                i = 52
                             Catch DBEx As Exception
-                                i = 53
                             End Try
-                            i = 54
                         Next
-                        i = 55
                     End If
                 Catch SQLEx As Exception
-                    TempStr = SQLEx.Message
-                    SSMGlobal.SAFMsgBox(UIStrings.SStr(UIStrings.safStrings.str_ErrSQLConnectionFailure) & vbCrLf & TempStr, SAFMsgBoxStyle.vbOKOnly + SAFMsgBoxStyle.vbExclamation, "", "", 0)
+                    SSMGlobal.SAFMsgBox(UIStrings.SStr(UIStrings.safStrings.str_ErrSQLConnectionFailure) & vbCrLf & SQLEx.Message, SAFMsgBoxStyle.vbOKOnly + SAFMsgBoxStyle.vbExclamation, "", "", 0)
                 End Try
-                i = 56
             End With
-            i = 57
             Me.Cursor = System.Windows.Forms.Cursors.Default
-            i = 58
             DBList.EndUpdate()
 
-            i = 59
             ' Selecting the first entry keeps SelectedItem non-null for cmdOK_Click.
             If DBList.Items.Count > 0 Then
-                i = 60
                 DBList.SelectedIndex = 0
-                i = 61
                 DBList.Select()
-                i = 62
             End If
 
 ShowDBDone:
-            i = 63
             EnableBtns()
-            i = 64
             Me.Cursor = System.Windows.Forms.Cursors.Default
-            i = 65
         End Using
 
     End Sub
