@@ -60,11 +60,10 @@ Friend Module UIStrings
     End Enum
 
     ''' <summary>
-    ''' The first bound, 39, is the value of str_Last, the highest enum member. Each new id shifts
-    ''' str_Last up by one, so this bound must grow with it. The second bound must cover every
-    ''' SAFLanguageEnum value used as a column.
+    ''' The first bound is str_Last, the highest enum member, so it grows with each new id. The
+    ''' second bound must cover every SAFLanguageEnum value used as a column.
     ''' </summary>
-    Private strArray(39, 5) As String
+    Private strArray(safStrings.str_Last, 5) As String
 
     ''' <summary>
     ''' This must run before SStr. Until then every entry is Nothing.

@@ -275,7 +275,7 @@ L0:
                    ctlsNum = 1 'OK
                    cmdYes.Visible = True
                    cmdYes.Text = UIStrings.SStr(UIStrings.safStrings.strmboxOK)
-                   cmdYes.Tag = CType(1, Mellaria.SAF.SAFTypeLibNET.SAFMsgBoxResult)
+                   cmdYes.Tag = MsgBoxResult.Ok
                    cmdNo.Visible = False
                    cmdCancel.Visible = False
 
@@ -290,12 +290,12 @@ L0:
                    ctlsNum = 2 'OK, Cancel
                    cmdYes.Visible = True
                    cmdYes.Text = UIStrings.SStr(UIStrings.safStrings.strmboxOK)
-                   cmdYes.Tag = CType(1, Mellaria.SAF.SAFTypeLibNET.SAFMsgBoxResult)
+                   cmdYes.Tag = MsgBoxResult.Ok
                    cmdNo.Visible = False
                    cmdCancel.Visible = True
                    Me.CancelButton = cmdCancel
                    cmdCancel.Text = UIStrings.SStr(UIStrings.safStrings.strmboxCancel)
-                   cmdCancel.Tag = CType(2, Mellaria.SAF.SAFTypeLibNET.SAFMsgBoxResult)
+                   cmdCancel.Tag = MsgBoxResult.Cancel
 
                    ReturnAction = 1
                    BtnClickPos = 2
@@ -309,7 +309,7 @@ L0:
                    cmdYes.Tag = MsgBoxResult.Abort
                    cmdNo.Visible = True
                    cmdNo.Text = UIStrings.SStr(UIStrings.safStrings.strmboxRetry)
-                   cmdNo.Tag = CType(4, Mellaria.SAF.SAFTypeLibNET.SAFMsgBoxResult)
+                   cmdNo.Tag = MsgBoxResult.Retry
                    cmdCancel.Visible = True
                    cmdCancel.Text = UIStrings.SStr(UIStrings.safStrings.strmboxIgnore)
                    cmdCancel.Tag = MsgBoxResult.Ignore
@@ -323,14 +323,14 @@ L0:
                    ctlsNum = 3 '"Yes", "No", "Cancel"
                    cmdYes.Visible = True
                    cmdYes.Text = UIStrings.SStr(UIStrings.safStrings.strmboxYes)
-                   cmdYes.Tag = CType(6, Mellaria.SAF.SAFTypeLibNET.SAFMsgBoxResult)
+                   cmdYes.Tag = MsgBoxResult.Yes
                    cmdNo.Visible = True
                    cmdNo.Text = UIStrings.SStr(UIStrings.safStrings.strmboxNo)
-                   cmdNo.Tag = CType(7, Mellaria.SAF.SAFTypeLibNET.SAFMsgBoxResult)
+                   cmdNo.Tag = MsgBoxResult.No
                    cmdCancel.Visible = True
                    Me.CancelButton = cmdCancel
                    cmdCancel.Text = UIStrings.SStr(UIStrings.safStrings.strmboxCancel)
-                   cmdCancel.Tag = CType(2, Mellaria.SAF.SAFTypeLibNET.SAFMsgBoxResult)
+                   cmdCancel.Tag = MsgBoxResult.Cancel
 
                    ReturnAction = 1
                    mHelp = 2
@@ -339,10 +339,10 @@ L0:
                    ctlsNum = 2 '"Yes", "No"
                    cmdYes.Visible = True
                    cmdYes.Text = UIStrings.SStr(UIStrings.safStrings.strmboxYes)
-                   cmdYes.Tag = CType(6, Mellaria.SAF.SAFTypeLibNET.SAFMsgBoxResult)
+                   cmdYes.Tag = MsgBoxResult.Yes
                    cmdNo.Visible = True
                    cmdNo.Text = UIStrings.SStr(UIStrings.safStrings.strmboxNo)
-                   cmdNo.Tag = CType(7, Mellaria.SAF.SAFTypeLibNET.SAFMsgBoxResult)
+                   cmdNo.Tag = MsgBoxResult.No
                    cmdCancel.Visible = False
                    Me.CancelButton = cmdCancel
                    ReturnAction = 1
@@ -360,11 +360,11 @@ L0:
                    cmdYes.Visible = False
                    cmdNo.Visible = True
                    cmdNo.Text = UIStrings.SStr(UIStrings.safStrings.strmboxRetry)
-                   cmdNo.Tag = CType(4, Mellaria.SAF.SAFTypeLibNET.SAFMsgBoxResult)
+                   cmdNo.Tag = MsgBoxResult.Retry
                    cmdCancel.Visible = True
                    Me.CancelButton = cmdCancel
                    cmdCancel.Text = UIStrings.SStr(UIStrings.safStrings.strmboxCancel)
-                   cmdCancel.Tag = CType(2, Mellaria.SAF.SAFTypeLibNET.SAFMsgBoxResult)
+                   cmdCancel.Tag = MsgBoxResult.Cancel
 
                    mHelp = 1
                    BtnClickPos = 2

@@ -811,7 +811,7 @@ E_GetLine:
             txQuery.SelectionLength = Len(pSearch)
             txQuery.ScrollToCaret()
         Else
-            SAFMsgBox("No more matching results", CType(48, SAFMsgBoxStyle), "")
+            SAFMsgBox("No more matching results", SAFMsgBoxStyle.Exclamation, "")
         End If
     End Function
 
@@ -837,7 +837,7 @@ E_GetLine:
             Next
         End If
         If found = False Then
-            SAFMsgBox("No more records found", CType(48, SAFMsgBoxStyle), "")
+            SAFMsgBox("No more records found", SAFMsgBoxStyle.Exclamation, "")
         End If
         SearchInGrid = found
     End Function
