@@ -29,11 +29,11 @@ Partial Public Class SAFLogon
         If inAction Then
             Return
         End If
-        On Error GoTo error_Renamed
+        On Error GoTo ErrorExit
         Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
 
         Return
-error_Renamed:
+ErrorExit:
         ErrorHandler("SAFLogon.cmdCancel_Click")
     End Sub
 
@@ -46,7 +46,7 @@ error_Renamed:
         If inAction Then
             Return
         End If
-        On Error GoTo error_Renamed
+        On Error GoTo ErrorExit
         Me.Text = SStr(safStrings.str_LogonProcess)
         ' Lets the new title paint before Open blocks the UI thread.
         System.Windows.Forms.Application.DoEvents()
@@ -54,10 +54,10 @@ error_Renamed:
         If Logon(DataSource.Text, Trim(User.Text), Trim(Password.Text)) Then
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Else
-            GoTo error_Renamed
+            GoTo ErrorExit
         End If
         Return
-error_Renamed:
+ErrorExit:
         ErrorHandler("SAFLogon.cmdOK_Click")
     End Sub
 
@@ -113,9 +113,9 @@ error_Renamed:
                 If Not silent Then
                     SAFMsgBox(SStr(UIStrings.safStrings.str_ErrSQLConnectionFailure) & vbCrLf & errMsg, SAFMsgBoxStyle.Exclamation, "", "", 0)
                 End If
-                ' A failed Open leaves through error_Renamed and returns False without
+                ' A failed Open leaves through ErrorExit and returns False without
                 ' touching loginCount.
-                GoTo error_Renamed
+                GoTo ErrorExit
             End Try
 
             isLogged = True
@@ -151,7 +151,7 @@ error_Renamed:
         Return True
 
 
-error_Renamed:
+ErrorExit:
         inAction = False
         dontUnload = False
     End Function
@@ -206,7 +206,7 @@ error_Renamed:
         sBase = ""
         sUser = ""
         sPass = ""
-        On Error GoTo error_Renamed
+        On Error GoTo ErrorExit
         BackgroundColor = System.Drawing.ColorTranslator.ToOle(System.Drawing.SystemColors.Control)
         Me.BackColor = System.Drawing.ColorTranslator.FromOle(BackgroundColor)
 
@@ -265,7 +265,7 @@ error_Renamed:
             DataSource.Text = sDSN
         End If
         Return
-error_Renamed:
+ErrorExit:
         ErrorHandler("SAFLogon.Form_Load")
     End Sub
 
@@ -391,7 +391,7 @@ NextI:
         Dim pos As Integer
 
         If inAction Then Return
-        On Error GoTo error_Renamed
+        On Error GoTo ErrorExit
 
         tmpDB = Trim(DataSource.Text)
         ' Drive, UNC and .mdb entries are not SQL server names, so the dialog opens blank.
@@ -436,7 +436,7 @@ NextI:
 
         DataSource.Select()
 ' Also reached on success, so focus always returns to the data source box.
-error_Renamed:
+ErrorExit:
         On Error Resume Next
         DataSource.Focus()
     End Sub

@@ -68,11 +68,11 @@ Module SSMGlobal
 #Region "Miscellaneous"
 
     ' Real worker
-    Public Function ErrorHandler(Optional ByRef str_Renamed As String = "") As Boolean
+    Public Function ErrorHandler(Optional ByRef Caller As String = "") As Boolean
         ' It reports only when an error is pending. The function value is never assigned, so it
         ' always returns False.
         If Err.Number <> 0 Then
-            MsgBox(Err.Description + " ," + str_Renamed)
+            MsgBox(Err.Description + " ," + Caller)
         End If
     End Function
 

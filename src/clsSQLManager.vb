@@ -12,22 +12,22 @@ End Set
 End Property
 
 Public Function Logon(ByVal DataBase As String, ByVal UserID As String, ByVal PWD As String, Optional ByVal ShowDialog As Boolean = False) As Boolean
-Dim Sel As New SAFLogon
+Dim frmLogon As New SAFLogon
 Dim bRet As Boolean
 If ShowDialog = True Then
-If Sel.DataSource.Items.Contains(DataBase) = False Then Sel.DataSource.Items.Add(DataBase)
-Sel.DataSource.Text = DataBase
-Sel.User.Text = UserID
-Sel.Password.Text = PWD
-Sel.ShowDialog()
-mConnection = Sel.tCN
+If frmLogon.DataSource.Items.Contains(DataBase) = False Then frmLogon.DataSource.Items.Add(DataBase)
+frmLogon.DataSource.Text = DataBase
+frmLogon.User.Text = UserID
+frmLogon.Password.Text = PWD
+frmLogon.ShowDialog()
+mConnection = frmLogon.tCN
 ' A failed try leaves a connection that never opened, so the logon's own flag tells success.
-bRet = Sel.isLogged
+bRet = frmLogon.isLogged
 Else
-bRet = Sel.Logon(DataBase, UserID, PWD, True)
-mConnection = Sel.tCN
+bRet = frmLogon.Logon(DataBase, UserID, PWD, True)
+mConnection = frmLogon.tCN
 End If
-Sel.Close()
+frmLogon.Close()
 Return bRet
 End Function
 

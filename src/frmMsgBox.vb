@@ -22,7 +22,7 @@ Friend Class frmMsgBox
 	
 	Private mButtons As Mellaria.SAF.SAFTypeLibNET.SAFMsgBoxStyle
 	
-	Private tShowHelp As Integer
+	Private mHelpPos As Integer
 	
 	Private showDNDisplay As Boolean
 	Private iconTop As Integer
@@ -127,7 +127,7 @@ Friend Class frmMsgBox
                ' Retry/Cancel hides cmdYes, so its first button is cmdNo.
                mDefaultButton = If((mButtons And &H7) = &H5, "cmdNo", "cmdYes")
            ElseIf (mButtons And &H300) = &H100 Then
-               If tShowHelp = 2 Then
+               If mHelpPos = 2 Then
                    cmdHelp.Select()
                    mDefaultButton = "cmdHelp"
                    Exit Sub
@@ -146,7 +146,7 @@ Friend Class frmMsgBox
                    End Select
                End If
            ElseIf (mButtons And &H300) = &H200 Then
-               If tShowHelp = 3 Then
+               If mHelpPos = 3 Then
                    cmdHelp.Select()
                    mDefaultButton = "cmdHelp"
                    Exit Sub
@@ -160,7 +160,7 @@ Friend Class frmMsgBox
                    End Select
                End If
            ElseIf (mButtons And &H300) = &H300 Then
-               If tShowHelp = 4 Then
+               If mHelpPos = 4 Then
                    cmdHelp.Select()
                    mDefaultButton = "cmdHelp"
                End If
@@ -232,11 +232,9 @@ L0:
            , Optional ByVal Title As String = "", Optional ByVal Helpfile As String = "" _
            , Optional ByVal Context As Integer = 0, Optional ByVal Params As Mellaria.SAF.SAFParamsTypeLib.ISAFParams = Nothing)
 
-           'This is for compatibility with older code
-           Dim callFromStatement As Boolean ' True if called using an MsgBox function call
-           'or False if called from MsgBox statement
-           Dim ReturnAction As Integer
-           Dim mHelp As Integer
+           Dim hasIcon As Boolean
+           Dim yesPos As Integer
+           Dim noPos As Integer
 
            Dim sReportString As String = ""
            Dim tValign As Integer
@@ -245,7 +243,7 @@ L0:
            mButtons = Buttons
 
            ' True whenever any icon bit is set; it decides whether room is left for an icon.
-           callFromStatement = ((Buttons And MB_ICONMASK) <> 0)
+           hasIcon = ((Buttons And MB_ICONMASK) <> 0)
 
            mParams = Params
 
@@ -255,14 +253,14 @@ L0:
            Dim btnSpace As Integer = c_btnSpacing
            Dim whiteSpace As Integer = c_whiteSpace
 
-           Dim lOffset As Integer
+           Dim btnRowWidth As Integer
            Dim iOffset As Integer
            Dim tOffset As Integer
 
            Dim ctlsNum As Integer
-           Dim BtnClickPos As Integer
+           Dim cancelPos As Integer
 
-           Dim lWidth As Integer
+           Dim btnRowLeft As Integer
 
            Dim viewPortWidth As Integer
            Dim viewPortHeight As Integer
@@ -279,10 +277,10 @@ L0:
                    cmdNo.Visible = False
                    cmdCancel.Visible = False
 
-                   ReturnAction = 1
-                   If (callFromStatement = False) Then
+                   yesPos = 1
+                   If (hasIcon = False) Then
                        Buttons = CType(Buttons Or 64, Mellaria.SAF.SAFTypeLibNET.SAFMsgBoxStyle)
-                       callFromStatement = True
+                       hasIcon = True
                    End If
                    mDefaultButton = "cmdYes"
                    Me.CancelButton = cmdYes
@@ -297,8 +295,8 @@ L0:
                    cmdCancel.Text = UIStrings.SStr(UIStrings.safStrings.strmboxCancel)
                    cmdCancel.Tag = MsgBoxResult.Cancel
 
-                   ReturnAction = 1
-                   BtnClickPos = 2
+                   yesPos = 1
+                   cancelPos = 2
                    mDefaultButton = "cmdYes"
                ' CancelButton is not changed here, so Escape presses whichever button it already
                ' names; from the designer that is cmdCancel, here captioned Ignore.
@@ -314,11 +312,11 @@ L0:
                    cmdCancel.Text = UIStrings.SStr(UIStrings.safStrings.strmboxIgnore)
                    cmdCancel.Tag = MsgBoxResult.Ignore
 
-                   ' ReturnAction, mHelp, BtnClickPos and tShowHelp are 1-based positions for
+                   ' yesPos, noPos, cancelPos and mHelpPos are 1-based positions for
                    ' cmdYes, cmdNo, cmdCancel and cmdHelp; 0 leaves that button unplaced.
-                   ReturnAction = 1
-                   mHelp = 2
-                   BtnClickPos = 3
+                   yesPos = 1
+                   noPos = 2
+                   cancelPos = 3
                Case 3
                    ctlsNum = 3 '"Yes", "No", "Cancel"
                    cmdYes.Visible = True
@@ -332,9 +330,9 @@ L0:
                    cmdCancel.Text = UIStrings.SStr(UIStrings.safStrings.strmboxCancel)
                    cmdCancel.Tag = MsgBoxResult.Cancel
 
-                   ReturnAction = 1
-                   mHelp = 2
-                   BtnClickPos = 3
+                   yesPos = 1
+                   noPos = 2
+                   cancelPos = 3
                Case 4
                    ctlsNum = 2 '"Yes", "No"
                    cmdYes.Visible = True
@@ -345,14 +343,14 @@ L0:
                    cmdNo.Tag = MsgBoxResult.No
                    cmdCancel.Visible = False
                    Me.CancelButton = cmdCancel
-                   ReturnAction = 1
-                   mHelp = 2
+                   yesPos = 1
+                   noPos = 2
 
                    ' Yes/No without an icon gets Question (32), which also selects the label
                    ' display further down.
-                   If callFromStatement = False Then
+                   If hasIcon = False Then
                        Buttons = CType(Buttons Or 32, Mellaria.SAF.SAFTypeLibNET.SAFMsgBoxStyle)
-                       callFromStatement = True
+                       hasIcon = True
                    End If
                Case 5
                    ctlsNum = 2 '"Retry", "Cancel"
@@ -366,8 +364,8 @@ L0:
                    cmdCancel.Text = UIStrings.SStr(UIStrings.safStrings.strmboxCancel)
                    cmdCancel.Tag = MsgBoxResult.Cancel
 
-                   mHelp = 1
-                   BtnClickPos = 2
+                   noPos = 1
+                   cancelPos = 2
            End Select
 
            ' Params may override captions; an empty caption keeps the one set above. Without
@@ -411,9 +409,9 @@ L0:
            End If
 
            chkDontDisplay.Visible = showDNDisplay
-           lOffset = (ctlsNum * btnWidth) + ((ctlsNum - 1) * btnSpace) 'space for the buttons
+           btnRowWidth = (ctlsNum * btnWidth) + ((ctlsNum - 1) * btnSpace) 'space for the buttons
 
-           If callFromStatement Then
+           If hasIcon Then
                ' 46 is the 32-pixel icon plus the gap before the text; tOffset is the icon
                ' height.
                iOffset = (32 + whiteSpace)
@@ -457,16 +455,16 @@ L0:
            End If
            viewPortWidth = iOffset + lblPrompt.Width
            viewPortHeight = If(lblPrompt.Height > tOffset, lblPrompt.Height, tOffset)
-           ' lWidth is the left edge that centres the button row. Text 300 wide with an icon
+           ' btnRowLeft is the left edge that centres the button row. Text 300 wide with an icon
            ' gives 346; two buttons take 176, so 14 + (346 - 176) / 2 = 99.
-           If viewPortWidth > lOffset Then
-               lWidth = CInt(whiteSpace + ((viewPortWidth - lOffset) / 2))
+           If viewPortWidth > btnRowWidth Then
+               btnRowLeft = CInt(whiteSpace + ((viewPortWidth - btnRowWidth) / 2))
            Else
-               lWidth = whiteSpace
+               btnRowLeft = whiteSpace
            End If
            ' Same example: width 346 + 28 + 6 = 380. The height adds the border and caption size,
            ' plus room for the checkbox when it is shown.
-           Me.Width = If(viewPortWidth > lOffset, viewPortWidth + (2 * whiteSpace), lOffset + (2 * whiteSpace)) + 6
+           Me.Width = If(viewPortWidth > btnRowWidth, viewPortWidth + (2 * whiteSpace), btnRowWidth + (2 * whiteSpace)) + 6
            Me.Height = viewPortHeight + btnHeight + (3 * whiteSpace) + (Me.Height - Me.ClientRectangle.Height) + If(showDNDisplay, 2 * whiteSpace, 0)
 
            If VB.Len(Title) > 0 Then
@@ -499,24 +497,24 @@ L0:
            If showDNDisplay Then
                ' With one button the checkbox lines up with the prompt, otherwise with the button
                ' row.
-               chkDontDisplay.SetBounds(If(ctlsNum > 1, lWidth, lblPrompt.Left), tValign, 0, 0, Windows.Forms.BoundsSpecified.X Or Windows.Forms.BoundsSpecified.Y)
+               chkDontDisplay.SetBounds(If(ctlsNum > 1, btnRowLeft, lblPrompt.Left), tValign, 0, 0, Windows.Forms.BoundsSpecified.X Or Windows.Forms.BoundsSpecified.Y)
                tValign = tValign + (2 * whiteSpace)
            End If
 
-           If ReturnAction > 0 Then
-               cmdYes.SetBounds(lWidth + ((ReturnAction - 1) * (btnWidth + btnSpace)), tValign, btnWidth, btnHeight)
+           If yesPos > 0 Then
+               cmdYes.SetBounds(btnRowLeft + ((yesPos - 1) * (btnWidth + btnSpace)), tValign, btnWidth, btnHeight)
            End If
 
-           If mHelp > 0 Then
-               cmdNo.SetBounds(lWidth + ((mHelp - 1) * (btnWidth + btnSpace)), tValign, btnWidth, btnHeight)
+           If noPos > 0 Then
+               cmdNo.SetBounds(btnRowLeft + ((noPos - 1) * (btnWidth + btnSpace)), tValign, btnWidth, btnHeight)
            End If
 
-           If BtnClickPos > 0 Then
-               cmdCancel.SetBounds(lWidth + ((BtnClickPos - 1) * (btnWidth + btnSpace)), tValign, btnWidth, btnHeight)
+           If cancelPos > 0 Then
+               cmdCancel.SetBounds(btnRowLeft + ((cancelPos - 1) * (btnWidth + btnSpace)), tValign, btnWidth, btnHeight)
            End If
 
-           If tShowHelp > 0 Then
-               cmdHelp.SetBounds(lWidth + ((tShowHelp - 1) * (btnWidth + btnSpace)), tValign, btnWidth, btnHeight)
+           If mHelpPos > 0 Then
+               cmdHelp.SetBounds(btnRowLeft + ((mHelpPos - 1) * (btnWidth + btnSpace)), tValign, btnWidth, btnHeight)
            End If
 
            ' Stored again after a default icon bit may have been added, so Paint draws that icon.

@@ -89,7 +89,7 @@ Friend Class frmSQLManager
     End Sub
 
 
-    Private Sub ADOCon_InfoMessage(ByVal sender As Object, ByVal e As SqlInfoMessageEventArgs) Handles SQLCon.InfoMessage
+    Private Sub SQLCon_InfoMessage(ByVal sender As Object, ByVal e As SqlInfoMessageEventArgs) Handles SQLCon.InfoMessage
         ' ------------------------------------------------------------------------------------
         If e.Errors.Count > 0 Then
             ' InfoMessage carries server messages such as PRINT output; they are appended to the

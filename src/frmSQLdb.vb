@@ -59,13 +59,13 @@ Friend Class frmSQLdb
     End Sub
 
     Private Sub cmdShow_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdShow.Click
-        Dim Server As String = ""
+        Dim DBName As String = ""
         Dim ConnString As String = ""
         Dim ActiveUserName As String = ""
 
-        Dim SrvList As List(Of String)
-        Dim scmString As SqlCommand
-        Dim drmString As SqlDataReader
+        Dim DBNames As List(Of String)
+        Dim DBCommand As SqlCommand
+        Dim DBReader As SqlDataReader
 
         'String Assignments
         SQLServer = Trim(cmbServer.Text)
@@ -121,26 +121,26 @@ Friend Class frmSQLdb
                 ' A query that fails after Open is reported in the same way, and the list is
                 ' still ended and the cursor reset below.
                 Try
-                    scmString = New SqlCommand("", cnSQLConnect)
-                    SrvList = New List(Of String)
+                    DBCommand = New SqlCommand("", cnSQLConnect)
+                    DBNames = New List(Of String)
 
                     If SQLUser = "" Then
-                        scmString.CommandText = "SELECT SUser_SName() AS Name"
-                        ActiveUserName = scmString.ExecuteScalar().ToString()
+                        DBCommand.CommandText = "SELECT SUser_SName() AS Name"
+                        ActiveUserName = DBCommand.ExecuteScalar().ToString()
                     Else
                         ActiveUserName = SQLUser
                     End If
-                    scmString.CommandText = "select name as database_name from master.dbo.sysdatabases order by name"
-                    drmString = scmString.ExecuteReader()
-                    If drmString.HasRows = True Then
-                        While drmString.Read()
+                    DBCommand.CommandText = "select name as database_name from master.dbo.sysdatabases order by name"
+                    DBReader = DBCommand.ExecuteReader()
+                    If DBReader.HasRows = True Then
+                        While DBReader.Read()
                             ' Names are buffered and the reader closed before the list box is filled.
-                            SrvList.Add(drmString("database_name").ToString())
+                            DBNames.Add(DBReader("database_name").ToString())
                         End While
-                        drmString.Close()
-                        For Each Server In SrvList
+                        DBReader.Close()
+                        For Each DBName In DBNames
                             Try
-                                DBList.Items.Add(Server)
+                                DBList.Items.Add(DBName)
                             Catch DBEx As Exception
                             End Try
                         Next
