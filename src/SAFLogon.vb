@@ -3,7 +3,6 @@ Option Compare Text
 Imports System
 Imports System.Data.SqlClient
 Imports Mellaria.SAF.SAFTypeLibNET
-Imports Mellaria.SAF.SAFServFunctions
 Imports Mellaria.SAF.SAFCompNET
 
 Partial Public Class SAFLogon
