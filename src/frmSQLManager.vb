@@ -322,10 +322,10 @@ Friend Class frmSQLManager
 
 
         Dim results() As String
-        ' The delimiter is a line of its own that holds GO followed by CRLF, matched
+        ' The delimiter is a line of its own that holds GO followed by CRLF or LF alone, matched
         ' case-sensitively. Because mQuery was trimmed, a final GO with no line after it stays
         ' inside the last batch.
-        results = System.Text.RegularExpressions.Regex.Split(mQuery, "^GO" + vbCrLf, System.Text.RegularExpressions.RegexOptions.Multiline)
+        results = System.Text.RegularExpressions.Regex.Split(mQuery, "^GO\r?\n", System.Text.RegularExpressions.RegexOptions.Multiline)
         ' With at least one delimiter, every batch runs through ExecuteNonQuery. No rows reach the
         ' grid in this mode; only server messages appear in the text pane.
         If UBound(results) > 0 Then

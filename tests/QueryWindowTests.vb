@@ -62,6 +62,12 @@ Public Class QueryWindowTests
                 Assert.True(window.txResult.Visible)
                 Assert.StartsWith("rows: 4", window.txResult.Text)
                 Assert.EndsWith("rows: 4" & vbCrLf, window.txResult.Text)
+
+                ' Lines that end in LF alone, as Enter types them under Mono, split the same way.
+                RunQuery(window, "insert into runs values (5)" & vbLf & "GO" & vbLf &
+                                 "DO $$ BEGIN RAISE NOTICE 'rows: %', (SELECT count(*) FROM runs); END $$" & vbLf & "GO" & vbLf)
+                Assert.True(window.txResult.Visible)
+                Assert.StartsWith("rows: 5", window.txResult.Text)
             End Sub)
     End Sub
 
