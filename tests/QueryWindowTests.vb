@@ -56,16 +56,17 @@ Public Class QueryWindowTests
                 Click(window.Run)
                 Assert.Equal("answer", window.dgResult.Columns(0).Name)
 
+                Dim noticeRowCount As String = "DO $$ BEGIN RAISE NOTICE 'rows: %', (SELECT count(*) FROM runs); END $$"
                 ' Only a line of its own ends a batch, not a line whose last word ends in GO.
                 RunQuery(window, "insert into runs select a + 3 from runs ALGO" & vbCrLf & "where ALGO.a = 1" & vbCrLf & "GO" & vbCrLf & vbCrLf & "GO" & vbCrLf &
-                                 "DO $$ BEGIN RAISE NOTICE 'rows: %', (SELECT count(*) FROM runs); END $$" & vbCrLf & "GO" & vbCrLf)
+                                 noticeRowCount & vbCrLf & "GO" & vbCrLf)
                 Assert.True(window.txResult.Visible)
                 Assert.StartsWith("rows: 4", window.txResult.Text)
                 Assert.EndsWith("rows: 4" & vbCrLf, window.txResult.Text)
 
                 ' Lines that end in LF alone, as Enter types them under Mono, split the same way.
                 RunQuery(window, "insert into runs values (5)" & vbLf & "GO" & vbLf &
-                                 "DO $$ BEGIN RAISE NOTICE 'rows: %', (SELECT count(*) FROM runs); END $$" & vbLf & "GO" & vbLf)
+                                 noticeRowCount & vbLf & "GO" & vbLf)
                 Assert.True(window.txResult.Visible)
                 Assert.StartsWith("rows: 5", window.txResult.Text)
             End Sub)
