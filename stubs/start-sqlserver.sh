@@ -16,7 +16,9 @@ fi
 
 cluster=$(pg_lsclusters -h | awk 'NR==1 {print $1" "$2}')
 [ -n "$cluster" ] || { pg_createcluster 15 main >/dev/null; cluster="15 main"; }
-pg_lsclusters -h | grep -q online || pg_ctlcluster $cluster start
+# A server that was stopped without shutting down leaves its socket's lock file, and where its process
+# number now belongs to another process of the postgres user, the server won't start while it stands.
+pg_lsclusters -h | grep -q online || { rm -f /var/run/postgresql/.s.PGSQL.$PG_PORT.lock; pg_ctlcluster $cluster start; }
 psql_as() { su postgres -c "PGOPTIONS=--client-min-messages=warning psql -qtA -v ON_ERROR_STOP=1 -p $PG_PORT $*"; }
 psql_as "-c \"DO \\\$\\\$ BEGIN IF NOT EXISTS (SELECT FROM pg_roles WHERE rolname = '$LOGIN_USER') THEN CREATE ROLE $LOGIN_USER LOGIN PASSWORD '$LOGIN_PASSWORD'; END IF; END \\\$\\\$\""
 for db in template1 tempdb demo; do
