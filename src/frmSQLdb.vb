@@ -105,22 +105,13 @@ Friend Class frmSQLdb
 
         Using cnSQLConnect As New SqlConnection()
             With cnSQLConnect
+                ' A failed Open or a failed query after it is reported, and the list is ended.
                 Try
                     .ConnectionString = ConnString
                     .Open()
-                Catch SQLEx As Exception
-                    SSMGlobal.SAFMsgBox(UIStrings.SStr(UIStrings.safStrings.str_ErrSQLConnectionFailure) & vbCrLf & SQLEx.Message, SAFMsgBoxStyle.vbOKOnly + SAFMsgBoxStyle.vbExclamation, "", "", 0)
-                    DBList.EndUpdate()
-                    ' The label is inside the Using block, so the connection is still disposed at
-                    ' End Using.
-                    GoTo ShowDBDone
-                End Try
-                ' Set only after Open succeeds; EnableBtns enables OK only when this is True.
-                mLogged = True
+                    ' Set only after Open succeeds; EnableBtns enables OK only when this is True.
+                    mLogged = True
 
-                ' A query that fails after Open is reported in the same way, and the list is
-                ' still ended and the cursor reset below.
-                Try
                     DBCommand = New SqlCommand("", cnSQLConnect)
                     DBNames = New List(Of String)
 
@@ -147,6 +138,10 @@ Friend Class frmSQLdb
                     End If
                 Catch SQLEx As Exception
                     SSMGlobal.SAFMsgBox(UIStrings.SStr(UIStrings.safStrings.str_ErrSQLConnectionFailure) & vbCrLf & SQLEx.Message, SAFMsgBoxStyle.vbOKOnly + SAFMsgBoxStyle.vbExclamation, "", "", 0)
+                    DBList.EndUpdate()
+                    ' The label is inside the Using block, so the connection is still disposed at
+                    ' End Using.
+                    GoTo ShowDBDone
                 End Try
             End With
             Me.Cursor = System.Windows.Forms.Cursors.Default
